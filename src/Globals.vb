@@ -1237,6 +1237,37 @@ errjump:
     End Function
 
     ''' <summary>
+    ''' POSTs the XML text, as the program's byte strings, to url and returns the reply, or "" when
+    ''' the request fails or takes longer than timeoutseconds. The system proxy is used only when
+    ''' configuseproxyserver is set.
+    ''' </summary>
+    Public Function PostXMLData(ByVal xml As String, ByVal url As String, Optional ByVal timeoutseconds As Integer = 60) As String
+        Try
+            Dim request As Net.HttpWebRequest = Net.WebRequest.Create(url)
+            request.Method = "POST"
+            request.ContentType = "text/xml"
+            request.Timeout = timeoutseconds * 1000
+            request.ReadWriteTimeout = timeoutseconds * 1000
+            If Not configuseproxyserver Then request.Proxy = Nothing
+            Dim body() As Byte = StringToBytes(xml)
+            Using stream As IO.Stream = request.GetRequestStream()
+                stream.Write(body, 0, body.Length)
+            End Using
+            Using response As Net.WebResponse = request.GetResponse(), reply As New IO.MemoryStream
+                response.GetResponseStream().CopyTo(reply)
+                Return BytesToString(reply.ToArray())
+            End Using
+        Catch
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>The recruiting server's import address for that connection.</summary>
+    Public Function PostXMLData(ByVal xml As String, ByVal inhalerinfo As modInhalerRun.clsInhalerInfoStructure) As String
+        Return PostXMLData(xml, inhalerinfo.DatabaseURL & "/pcrbin/inhale2.exe", 60)
+    End Function
+
+    ''' <summary>
     ''' Both "&lt;HTML" and "&lt;BODY" must appear somewhere, in any case.
     ''' </summary>
     Public Function ishtml(ByVal str As String) As Boolean
@@ -1252,6 +1283,7 @@ errjump:
     ''' Only the last 4 characters are compared, which is why "HTML" and "DOCX" carry no dot.
     ''' Three-letter extensions match only with their dot. Anything unlisted returns fileUNKNOWN.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function FileEncodingByExt(ByVal ext As String) As enumEncodingTyp
         If Len(ext) > 4 Then
             ext = Right(ext, 4)

@@ -745,4 +745,13 @@ Module ModInhalerGlobals
 
     End Function
 
+    ''' <summary>A quoted SQL string literal, apostrophes doubled as FixWord does.</summary>
+    Public Function sqlQuoted(ByVal value As String) As String
+        Return "'" & FixWord(value) & "'"
+    End Function
+
+    Public Function sqlExecuteNonQuery(ByVal connection As Data.SqlClient.SqlConnection, ByVal sql As String) As Integer
+        Return New Data.SqlClient.SqlCommand(sql, connection).ExecuteNonQuery()
+    End Function
+
 End Module

@@ -29,10 +29,10 @@ Friend Class clsImporterFILE
 
         Try
 
-            ' Execute only runs from the Watching status. The status then changes to
+            ' Execute only runs from the idle status. The status then changes to
             ' importingFILE, so another Execute that checks it does nothing until ResetStatus
             ' runs.
-            If statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.Watching Then
+            If statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.idle Then
                 ' Len of an empty or Nothing path is 0, which converts to False, so no folder
                 ' means no import.
                 If Len(localinhalerinfo.InhaleFolderFile) Then

@@ -214,7 +214,7 @@ Friend Class clsImporterMAPI
     Public Function Execute(ByVal localinhalerinfo As modInhalerRun.clsInhalerInfoStructure) As Boolean _
     Implements intpcrinterfaces.PCRImport.Execute
         Try
-            If statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.Watching Then
+            If statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.idle Then
                 statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.importingMAPI
                 localinhalerinfo.CurrentInhaleType = "EMAIL"
                 inhalerinfo = localinhalerinfo

@@ -16,7 +16,7 @@ Class clsImporterPCRMAIL
 
         ' Only one import may run at a time. If the status shows another run in progress, this
         ' returns False without doing any work.
-        If statusUpdater.CurrentStatus <> modInhalerRun.clsStatusUpdater.InhstatusEnum.notrunning Then
+        If statusUpdater.CurrentStatus <> modInhalerRun.clsStatusUpdater.InhstatusEnum.idle Then
             Exit Function
         End If
 
@@ -52,7 +52,7 @@ Class clsImporterPCRMAIL
             statusUpdater.UpdateActivityLog("Resume Group Processed. [" & statusUpdater.InhaleCount & "] Items Total")
         End If
 
-        ' Returns the status to not running, so the next Execute passes the check at the top.
+        ' Returns the status to idle, so the next Execute passes the check at the top.
         statusUpdater.ResetStatus()
 
     End Function

@@ -276,19 +276,19 @@ done:
 
     Function AbbrStatus(statusenum As Integer) As String
         Select Case statusenum
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.BADADDRESSNOMATCH
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.BAD_EMAIL
                 Return "BADM"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.GOODCONNECTION
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.GOOD_EMAIL
                 Return "GOOD"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.GRAYLISTED
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.GREYLISTED_EMAIL
                 Return "GRAY"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.NOMXRECORDS
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.BAD_MX
                 Return "MXNG"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.SOFTBLACKLIST
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.BLACKLIST
                 Return "SBLK"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.TEMPCANTCONNECT
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.BADCONNECTION
                 Return "CCON"
-            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.TEMPMALFORMED
+            Case clsEmlVerify.eEMAIL_ADDRESS_VERIFY.MALFORMED
                 Return "MALF"
             Case Else
                 Return "UNKN"

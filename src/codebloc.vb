@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic
 
 Friend Class codebloc
     Private dyndic As New Hashtable
-    Public Default Property Dynamic(ByVal fieldname As String) As Object
+    Public Default Property Item(ByVal fieldname As String) As Object
         Get
             Dim r
             ' An empty name returns the buffer itself.
