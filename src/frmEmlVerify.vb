@@ -59,7 +59,7 @@ Friend Class frmEmlVerify
         ListView1.Columns(0).Width = 600
 
         ' The default recheck cutoff is one year before now.
-        dtRecheck.Text = DateAdd(DateInterval.Year, -1, Now)
+        dtRecheck.Value = DateAdd(DateInterval.Year, -1, Now)
 
         newthread = New System.Threading.Thread(AddressOf Thread_Monitor2)
         newthread.IsBackground = True
