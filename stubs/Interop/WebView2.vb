@@ -79,7 +79,13 @@ Namespace Microsoft.Web.WebView2.WinForms
                 End If
                 page.Text = text
                 If text.TrimStart().StartsWith("{") AndAlso text.TrimEnd().EndsWith("}") Then
-                    RaiseEvent WebMessageReceived(Me, New Core.CoreWebView2WebMessageReceivedEventArgs(text.Trim()))
+                    ' Posted as the page's script would, after this navigation has returned.
+                    Dim message As New Core.CoreWebView2WebMessageReceivedEventArgs(text.Trim())
+                    If IsHandleCreated Then
+                        BeginInvoke(New Action(Sub() RaiseEvent WebMessageReceived(Me, message)))
+                    Else
+                        RaiseEvent WebMessageReceived(Me, message)
+                    End If
                 End If
             End Set
         End Property
