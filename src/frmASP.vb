@@ -74,7 +74,8 @@ Friend Class frmASP
         Dim dict = jss.Deserialize(e.WebMessageAsJson, Response.GetType)
         dict.host = txtURL.Text
         Response = dict
-        Me.Hide()
+        ' Close, not Hide: under Mono a hidden modal window leaves its owner disabled.
+        Me.Close()
     End Sub
 
     '-------------------  opens A NEW EDGE WINDOW FOR SSO WINDOWS CROSS DOMAIN PAGES AND WITH WEBVIEW2 CANNOT USE ALERT() TO MOVE OAUTH HANDSHAKE

@@ -25,12 +25,12 @@ Friend Class frmDropdown
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click, lstItems.DoubleClick
         If lstItems.SelectedItem IsNot Nothing Then selecteditem = lstItems.SelectedItem.Entry
-        Hide()
+        Close()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         selecteditem = ""
-        Hide()
+        Close()
     End Sub
 
     Private Class ListItem

@@ -33,11 +33,11 @@ Friend Class frmPCRFolderList
 
     Private Sub Command1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Command1.Click
         If TreeView1.SelectedNode IsNot Nothing Then OutlookFolder = TreeView1.SelectedNode.Tag
-        Hide()
+        Close()
     End Sub
 
     Private Sub Command2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Command2.Click
         OutlookFolder = ""
-        Hide()
+        Close()
     End Sub
 End Class
