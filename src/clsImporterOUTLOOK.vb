@@ -246,7 +246,7 @@ continuedir:
         Catch
             statusUpdater.UpdateActivityLog("ERROR: Sub EnumMailItems Could not enumerate Outlook Items")
         Finally
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookitems)
+            ReleaseObj(outlookitems)
         End Try
 
     End Sub

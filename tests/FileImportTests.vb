@@ -16,10 +16,6 @@ Public Class FileImportTests
         server.Dispose()
     End Sub
 
-    Private Function ResumeText(ByVal email As String) As String
-        Return "Jane Example" & vbCrLf & "Email: " & email & vbCrLf & String.Join(vbCrLf, Enumerable.Repeat("Experienced engineer with many years of practice.", 10))
-    End Function
-
     Private Sub RunPass(Optional ByVal recurse As Boolean = False)
         Dim info = Connection(server)
         info.InhaleTypeFile = "FILE"

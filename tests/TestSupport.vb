@@ -21,6 +21,27 @@ Public Module TestSupport
         demomode = "DEMO"
         democount = 0
         rulesMinResumeSize = 100
+        Directory.CreateDirectory(GetTempDir() & "\inhaler")
+    End Sub
+
+    Friend Function ResumeText(ByVal email As String) As String
+        Return "Jane Example" & vbCrLf & "Email: " & email & vbCrLf & String.Join(vbCrLf, Enumerable.Repeat("Experienced engineer with many years of practice.", 10))
+    End Function
+
+    ''' <summary>Writes a MIME message with the given attachments (name, text) to file.</summary>
+    Friend Sub WriteMessage(ByVal file As String, ByVal subject As String, ByVal body As String, ParamArray attachments() As String)
+        Dim builder As New MimeKit.BodyBuilder With {.TextBody = body}
+        For i As Integer = 0 To attachments.Length - 1 Step 2
+            builder.Attachments.Add(attachments(i), Text.Encoding.UTF8.GetBytes(attachments(i + 1)))
+        Next
+        Dim msg As New MimeKit.MimeMessage
+        msg.From.Add(New MimeKit.MailboxAddress("Jane", "jane@example.com"))
+        msg.To.Add(New MimeKit.MailboxAddress("Jobs", "jobs@example.com"))
+        msg.Subject = subject
+        msg.Date = DateTimeOffset.Now
+        msg.Body = builder.ToMessageBody()
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        msg.WriteTo(file)
     End Sub
 
     Friend Function ActivityText() As String
@@ -42,7 +63,7 @@ Public Module TestSupport
         Public ReadOnly Port As Integer
         Private ReadOnly proc As Process
 
-        Public Sub New()
+        Public Sub New(Optional ByVal tls As Boolean = False)
             Dim db As String = Path.Combine(DataFolder, "databases", "demo")
             Directory.CreateDirectory(db)
             File.WriteAllText(Path.Combine(db, "users.txt"), "recruiter:secret" & vbLf & "jane:pw2" & vbLf)
@@ -55,6 +76,7 @@ Public Module TestSupport
             Dim psi As New ProcessStartInfo(If(Type.GetType("Mono.Runtime") IsNot Nothing, "mono", exe), If(Type.GetType("Mono.Runtime") IsNot Nothing, """" & exe & """", "")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
             psi.EnvironmentVariables("INHALER_SERVER_DATA") = DataFolder
             psi.EnvironmentVariables("INHALER_SERVER_PORT") = Port.ToString()
+            If tls Then psi.EnvironmentVariables("INHALER_SERVER_CERT") = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".inhaler-stubs", "localhost.pfx")
             proc = Process.Start(psi)
             For i As Integer = 1 To 100
                 Try
