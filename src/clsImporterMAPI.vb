@@ -65,7 +65,6 @@ Friend Class clsImporterMAPI
             MAPImessages1.FetchSorted = True
             MAPImessages1.FetchUnreadOnly = True
             MAPImessages1.Fetch()
-            MsgBox(MAPImessages1.MsgCount)
             ' Indices run from MsgCount-1 down to 0. An empty fetch skips the loop.
             For x = MAPImessages1.MsgCount - 1 To 0 Step -1
 

@@ -100,4 +100,33 @@ Public Class MailImportTests
         Assert.That(File.Exists(Path.Combine(folder, "imported", "saved.msg")), ActivityText())
         Assert.That(File.ReadAllText(Path.Combine(server.Resumes()(0), "resume.txt")), Does.Contain("saved@example.com"))
     End Sub
+
+    <Test>
+    Public Sub UnreadMapiMessagesArePostedOnce()
+        Dim root As String = NewTempFolder()
+        Environment.SetEnvironmentVariable("INHALER_MAPI_ROOT", root)
+        Dim box As String = Path.Combine(root, "jobs")
+        Directory.CreateDirectory(box)
+        File.WriteAllText(Path.Combine(box, "password.txt"), "mp")
+        WriteMessage(Path.Combine(box, "m1.eml"), "Application", "see attached", "cv.txt", ResumeText("m1@example.com"), "cover letter.txt", "Dear reader")
+        WriteMessage(Path.Combine(box, "m2.eml"), "Body", ResumeText("m2@example.com"))
+        WriteMessage(Path.Combine(box, "m3.eml"), "Read already", "old", "cv.txt", ResumeText("m3@example.com"))
+        Dim read = MimeKit.MimeMessage.Load(Path.Combine(box, "m3.eml"))
+        read.Headers("Status") = "R"
+        read.WriteTo(Path.Combine(box, "m3.eml"))
+        Dim info = Connection(server)
+        info.InhaleTypeEmail = "MAPI Compatible"
+        configmapiprofile = "jobs"
+        configmapipassword = "wrong"
+        Inhale_All(info)
+        Assert.That(server.Resumes(), [Is].Empty)
+        Assert.That(ActivityText(), Does.Contain("ERROR: Sub Initialize_MAPI"))
+        configmapipassword = "mp"
+        Inhale_All(info)
+        Dim texts = server.Resumes().Select(Function(r) File.ReadAllText(Path.Combine(r, "resume.txt"))).ToList()
+        Assert.That(texts.Count, [Is].EqualTo(2), ActivityText())
+        Assert.That(texts, Has.Some.Contains("m1@example.com").And.Some.Contains("m2@example.com").And.None.Contains("m3@example.com"))
+        Inhale_All(info)
+        Assert.That(server.Resumes().Length, [Is].EqualTo(2))
+    End Sub
 End Class
