@@ -1,0 +1,52 @@
+''' <summary>The configuration window's web sign-in, server test and rollup picker.</summary>
+<TestFixture>
+Public Class ConfigurationTests
+
+    <Test>
+    Public Sub WebSignInGivesATokenTheServerAcceptsAndTheRollupPickerReturnsTheChoice()
+        StartProgram()
+        Using server As New ServerProcess(tls:=True)
+            Dim asp As New frmASP With {.sUsername = "jane", .sDatabaseId = "demo", .sURL = "localhost"}
+            asp.OpenURL()
+            Assert.That(asp.Response.WebToken, [Is].Not.Empty)
+            Assert.That(asp.Response.UID, [Is].EqualTo("demo"))
+            Dim test As String = "<ACTION>TEST</ACTION><Sender><Id>demo</Id><Credential type=""clear""></Credential><Username>jane</Username><Webtoken>" & asp.Response.WebToken & "</Webtoken></Sender>"
+            Assert.That(PostXMLData(test, "https://localhost/pcrbin/inhale2.exe", 60), Does.StartWith("DATABASE"))
+            Assert.That(PostXMLData(test.Replace(asp.Response.WebToken, "forged"), "https://localhost/pcrbin/inhale2.exe", 60), Does.Not.StartWith("DATABASE"))
+
+            Dim picker As New frmDropdown With {.DropdownType = "ROLLUP", .DropdownCaption = "Rollup"}
+            picker.Opener = New modInhalerRun.clsInhalerInfoStructure With {.DatabaseURL = "https://localhost", .DatabaseId = "demo", .DatabaseUser = "jane", .WebToken = asp.Response.WebToken}
+            picker.Show()
+            Assert.That(picker.lstItems.Items.Count, [Is].EqualTo(2))
+            picker.lstItems.SelectedIndex = 1
+            picker.cmdOK.PerformClick()
+            Assert.That(ParseXML("code", picker.selecteditem), [Is].EqualTo("14"))
+            Assert.That(ParseXML("description", picker.selecteditem), [Is].EqualTo("Engineering"))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub SignInPageRefusesAUserNotInTheDatabase()
+        StartProgram()
+        Using server As New ServerProcess(tls:=True)
+            Dim asp As New frmASP With {.sUsername = "mallory", .sDatabaseId = "demo", .sURL = "localhost"}
+            asp.OpenURL()
+            Assert.That(asp.Response.WebToken, [Is].Null.Or.Empty)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AutoLaunchWritesAndRemovesTheRunValue()
+        StartProgram()
+        Dim cfg As New frmconfig
+        Dim click = GetType(frmconfig).GetMethod("ckAuto_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        cfg.ckAuto.Checked = True
+        click.Invoke(cfg, {cfg.ckAuto, EventArgs.Empty})
+        Dim run = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+        Assert.That(CStr(run.GetValue("Inhaler3")), Does.EndWith("Inhaler3.exe -hide"))
+        cfg.ckAuto.Checked = False
+        click.Invoke(cfg, {cfg.ckAuto, EventArgs.Empty})
+        run = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+        Assert.That(run.GetValue("Inhaler3"), [Is].Null)
+    End Sub
+End Class
