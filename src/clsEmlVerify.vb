@@ -155,7 +155,7 @@ Class clsEmlVerify
     End Function
 
     Public Function Check_Email(email_address As String, Optional from_email_address As String = "unknown@unknown.com", Optional domain As String = "127.0.0.1", Optional testconnection As Boolean = False) As eEMAIL_ADDRESS_VERIFY
-        Dim Winsock As Object
+        Dim Winsock As Object = CreateObject("MSWinsock.Winsock")
         Dim item_split() As String, indx As Integer, mx_records As ArrayList
         Dim sState As eEMAIL_ADDRESS_VERIFY, strResponse As String, to_record As Date
         Dim regexpval As String, arrvales() As String, regexpret As Integer, rexp As RegExp

@@ -81,7 +81,7 @@ Friend Class clsRunEmlVerify
             'Check connection to single email at yahoo or hotmail to see if port 25 is blocked
 
             Do
-                conv = verify.CheckSMTPconnection("probe@mailcheck.example")
+                conv = verify.CheckSMTPconnection("probe@mailcheck.test")
                 If conv = clsEmlVerify.eEMAIL_ADDRESS_VERIFY.GOODCONNECTION Then Exit Do
                 displaystatus.StatusUpdate(0) = "Could not connect to port 25. Retrying in 30 seconds..."
                 For i2 As Integer = 30 To 1 Step -1

@@ -133,7 +133,7 @@ Friend Class frmEmlVerify
         Dim emling As New clsEmlVerify
         Dim x As String
 
-        x = MsgBox(emling.CheckSMTPconnection("tester@mailcheck.example")).ToString()
+        x = MsgBox(emling.CheckSMTPconnection("tester@mailcheck.test")).ToString()
 
     End Sub
 

@@ -63,7 +63,7 @@ Public Module TestSupport
         Public ReadOnly Port As Integer
         Private ReadOnly proc As Process
 
-        Public Sub New(Optional ByVal tls As Boolean = False)
+        Public Sub New(Optional ByVal tls As Boolean = False, Optional ByVal smtp As Boolean = False)
             Dim db As String = Path.Combine(DataFolder, "databases", "demo")
             Directory.CreateDirectory(db)
             File.WriteAllText(Path.Combine(db, "users.txt"), "recruiter:secret" & vbLf & "jane:pw2" & vbLf)
@@ -76,6 +76,7 @@ Public Module TestSupport
             Dim psi As New ProcessStartInfo(If(Type.GetType("Mono.Runtime") IsNot Nothing, "mono", exe), If(Type.GetType("Mono.Runtime") IsNot Nothing, """" & exe & """", "")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
             psi.EnvironmentVariables("INHALER_SERVER_DATA") = DataFolder
             psi.EnvironmentVariables("INHALER_SERVER_PORT") = Port.ToString()
+            psi.EnvironmentVariables("INHALER_SMTP_PORT") = If(smtp, "25", "0")
             If tls Then psi.EnvironmentVariables("INHALER_SERVER_CERT") = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".inhaler-stubs", "localhost.pfx")
             proc = Process.Start(psi)
             For i As Integer = 1 To 100

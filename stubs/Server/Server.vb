@@ -3,8 +3,11 @@
 '   INHALER_SERVER_DATA  the data folder (default ./serverdata)
 '   INHALER_SERVER_PORT  the plain HTTP port (default 8080)
 '   INHALER_SERVER_CERT  a .pfx for HTTPS on INHALER_SERVER_TLSPORT (default 443); none, no HTTPS
+'   INHALER_SMTP_PORT    the mail server stand-in's port (default 25; 0, none)
 ' Data: databases/<id>/users.txt ("user:password" a line), rollups.txt ("code|description"),
-' resumes/<n>/ (what was posted), mail/<folder>/.../*.eml; tokens.txt holds issued web tokens.
+' resumes/<n>/ (what was posted), mail/<folder>/.../*.eml, verify.txt (the addresses to verify:
+' "address|result|attempts|date" a line); tokens.txt holds issued web tokens; mailboxes.txt
+' ("address" or "address|greylist" a line) is what the mail server stand-in knows.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
@@ -23,6 +26,8 @@ Module Server
         Dim certFile As String = Setting("INHALER_SERVER_CERT", "")
         Dim threads As New List(Of Thread) From {Listen(port, Nothing)}
         If certFile <> "" Then threads.Add(Listen(CInt(Setting("INHALER_SERVER_TLSPORT", "443")), New System.Security.Cryptography.X509Certificates.X509Certificate2(certFile, "")))
+        Dim smtpPort As Integer = CInt(Setting("INHALER_SMTP_PORT", "25"))
+        If smtpPort > 0 Then threads.Add(ListenSmtp(smtpPort))
         Console.WriteLine("Recruiting server stand-in on port " & port & ", data in " & DataRoot)
         For Each t In threads
             t.Join()
@@ -168,6 +173,10 @@ Module Server
                 Return NextMail(db, Field("FolderName", xml))
             Case "MOVEPCRMAIL"
                 Return MoveMail(db, Field("MailID", xml), Field("Status", xml))
+            Case "VERIFYLIST"
+                Return VerifyList(db, xml)
+            Case "VERIFYUPDATE"
+                Return VerifyUpdate(db, Field("Payload", xml))
         End Select
         Return "<CODE>0</CODE><Itemstatus><Description>unknown action " & action & "</Description></Itemstatus>"
     End Function
@@ -281,5 +290,98 @@ Module Server
         Directory.CreateDirectory(dir)
         System.IO.File.Move(file, Path.Combine(dir, Guid.NewGuid().ToString("N").Substring(0, 8) & "_" & Path.GetFileName(file)))
         Return "<CODE>200</CODE>"
+    End Function
+
+    Function VerifyRows(ByVal db As String) As List(Of String())
+        Dim file As String = Path.Combine(db, "verify.txt")
+        If Not System.IO.File.Exists(file) Then Return New List(Of String())
+        Return System.IO.File.ReadAllLines(file).Where(Function(l) l.Trim() <> "").Select(Function(l) (l & "|||").Split("|"c).Take(4).ToArray()).ToList()
+    End Function
+
+    ''' <summary>
+    ''' The addresses still to verify: never verified, or (as asked) verified before the cutoff date,
+    ''' greylisted, blacklisted; each fewer times than the retries.
+    ''' </summary>
+    Function VerifyList(ByVal db As String, ByVal xml As String) As String
+        Dim retries As Integer = CInt(Val(If(Field("retries", xml) = "", "10", Field("retries", xml))))
+        Dim cutoffText As String = Field("cutoffdate", xml)
+        Dim rows = VerifyRows(db).Where(Function(r)
+                                            If Val(r(2)) >= retries Then Return False
+                                            If r(1) = "" Then Return True
+                                            If cutoffText <> "" AndAlso r(3) <> "" AndAlso Date.Parse(r(3), Globalization.CultureInfo.InvariantCulture) < Date.Parse(cutoffText) Then Return True
+                                            If Field("graylist", xml) = "Y" AndAlso r(1) = "GRAY" Then Return True
+                                            Return Field("blacklist", xml) = "Y" AndAlso r(1) = "SBLK"
+                                        End Function).ToList()
+        Dim sb As New StringBuilder("<CODE>200</CODE>" & vbCrLf)
+        If Field("CALCULATETOTAL", xml) = "Y" Then sb.Append("<totalcount>" & rows.Count & "</totalcount>" & vbCrLf)
+        For Each r In rows
+            sb.Append("<item>" & r(0) & "</item>" & vbCrLf)
+        Next
+        Return sb.ToString()
+    End Function
+
+    Function VerifyUpdate(ByVal db As String, ByVal payload As String) As String
+        Dim rows = VerifyRows(db)
+        For Each m As Match In Regex.Matches(payload, "<id>(.*?)</id><rslt>(.*?)</rslt>")
+            Dim row = rows.FirstOrDefault(Function(r) String.Equals(r(0), m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
+            If row Is Nothing Then Continue For
+            row(1) = m.Groups(2).Value
+            row(2) = (Val(row(2)) + 1).ToString()
+            row(3) = Date.Now.ToString("s")
+        Next
+        System.IO.File.WriteAllLines(Path.Combine(db, "verify.txt"), rows.Select(Function(r) String.Join("|", r)))
+        Return "<CODE>200</CODE>"
+    End Function
+
+    ''' <summary>The mail server stand-in: greets, answers HELO/EHLO and MAIL FROM, and RCPT TO from mailboxes.txt.</summary>
+    Function ListenSmtp(ByVal port As Integer) As Thread
+        Dim listener As New TcpListener(IPAddress.Loopback, port)
+        listener.Start()
+        Dim t As New Thread(Sub()
+                                Do
+                                    Dim client As TcpClient = listener.AcceptTcpClient()
+                                    ThreadPool.QueueUserWorkItem(Sub() ServeSmtp(client))
+                                Loop
+                            End Sub)
+        t.Start()
+        Return t
+    End Function
+
+    Sub ServeSmtp(ByVal client As TcpClient)
+        Try
+            Dim stream As NetworkStream = client.GetStream()
+            Using reader As New StreamReader(stream, Encoding.ASCII), writer As New StreamWriter(stream, Encoding.ASCII)
+                writer.NewLine = vbCrLf
+                writer.AutoFlush = True
+                writer.WriteLine("220 mx.mailcheck.test ESMTP stand-in ready")
+                Do
+                    Dim line As String = reader.ReadLine()
+                    If line Is Nothing Then Exit Do
+                    Dim verb As String = line.Split(" "c)(0).ToUpperInvariant()
+                    Select Case verb
+                        Case "HELO", "EHLO", "MAIL", "RSET", "NOOP"
+                            writer.WriteLine("250 OK")
+                        Case "RCPT"
+                            writer.WriteLine(Recipient(Regex.Match(line, "<(.*?)>").Groups(1).Value))
+                        Case "QUIT"
+                            writer.WriteLine("221 closing connection")
+                            Exit Do
+                        Case Else
+                            writer.WriteLine("502 command not implemented")
+                    End Select
+                Loop
+            End Using
+            client.Close()
+        Catch ex As Exception
+            Console.WriteLine("smtp session failed: " & ex.Message)
+        End Try
+    End Sub
+
+    Function Recipient(ByVal address As String) As String
+        Dim file As String = Path.Combine(DataRoot, "mailboxes.txt")
+        Dim known = If(System.IO.File.Exists(file), System.IO.File.ReadAllLines(file), New String() {}).Select(Function(l) l.Trim().Split("|"c)).FirstOrDefault(Function(p) String.Equals(p(0), address, StringComparison.OrdinalIgnoreCase))
+        If known Is Nothing Then Return "550 " & address & "... Addressee unknown"
+        If known.Length > 1 AndAlso known(1) = "greylist" Then Return "451 " & address & " greylisted, try again later"
+        Return "250 " & address & " OK"
     End Function
 End Module
