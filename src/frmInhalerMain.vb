@@ -11,7 +11,7 @@ Friend Class frmInhalerMain
     Private Sub frmInhalerMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         apppath = Application.StartupPath
         inhalerapppath = apppath
-        inhaleruserpath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Inhaler3")
+        inhaleruserpath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "inhaler3")
         My.Computer.FileSystem.CreateDirectory(inhaleruserpath)
 
         If InStr(Command(), "register", CompareMethod.Text) > 0 Then
