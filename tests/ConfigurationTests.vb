@@ -8,7 +8,7 @@ Public Class ConfigurationTests
         Using server As New ServerProcess(tls:=True)
             Dim asp As New frmASP With {.sUsername = "jane", .sDatabaseId = "demo", .sURL = "localhost"}
             asp.OpenURL()
-            Assert.That(asp.Response.WebToken, [Is].Not.Empty)
+            Assert.That(asp.Response.WebToken, [Is].Not.Null.And.Not.Empty)
             Assert.That(asp.Response.UID, [Is].EqualTo("demo"))
             Dim test As String = "<ACTION>TEST</ACTION><Sender><Id>demo</Id><Credential type=""clear""></Credential><Username>jane</Username><Webtoken>" & asp.Response.WebToken & "</Webtoken></Sender>"
             Assert.That(PostXMLData(test, "https://localhost/pcrbin/inhale2.exe", 60), Does.StartWith("DATABASE"))

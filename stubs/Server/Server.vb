@@ -24,10 +24,12 @@ Module Server
         Directory.CreateDirectory(Path.Combine(DataRoot, "databases"))
         Dim port As Integer = CInt(Setting("INHALER_SERVER_PORT", "8080"))
         Dim certFile As String = Setting("INHALER_SERVER_CERT", "")
-        Dim threads As New List(Of Thread) From {Listen(port, Nothing)}
+        ' The plain port opens last, so a caller that waits for it finds the others ready.
+        Dim threads As New List(Of Thread)
         If certFile <> "" Then threads.Add(Listen(CInt(Setting("INHALER_SERVER_TLSPORT", "443")), New System.Security.Cryptography.X509Certificates.X509Certificate2(certFile, "")))
         Dim smtpPort As Integer = CInt(Setting("INHALER_SMTP_PORT", "25"))
         If smtpPort > 0 Then threads.Add(ListenSmtp(smtpPort))
+        threads.Add(Listen(port, Nothing))
         Console.WriteLine("Recruiting server stand-in on port " & port & ", data in " & DataRoot)
         For Each t In threads
             t.Join()
