@@ -13,7 +13,6 @@ Namespace Microsoft.Web.WebView2.Core
 
     Public Class CoreWebView2InitializationCompletedEventArgs
         Inherits EventArgs
-        Public ReadOnly Property IsSuccess As Boolean = True
     End Class
 
     Public Class CoreWebView2WebMessageReceivedEventArgs
