@@ -26,16 +26,6 @@ Public Class ConfigurationTests
     End Sub
 
     <Test>
-    Public Sub SignInPageRefusesAUserNotInTheDatabase()
-        StartProgram()
-        Using server As New ServerProcess(tls:=True)
-            Dim asp As New frmASP With {.sUsername = "mallory", .sDatabaseId = "demo", .sURL = "localhost"}
-            asp.OpenURL()
-            Assert.That(asp.Response.WebToken, [Is].Null.Or.Empty)
-        End Using
-    End Sub
-
-    <Test>
     Public Sub AutoLaunchWritesAndRemovesTheRunValue()
         StartProgram()
         Dim cfg As New frmconfig

@@ -48,8 +48,9 @@ Public Class ProgramTests
     <Test>
     Public Sub EveryWindowOpens()
         For Each f As Form In {New frmconfig, New frmRules1, New frmEmlVerify, New frmMapiList, New frmUserMap, New frmASP, New frmInhalerMain}
-            Assert.That(f.Icon, [Is].Not.Null)
-            f.Dispose()
+            f.Show()
+            Assert.That(f.Visible, f.Name)
+            f.Close()
         Next
     End Sub
 End Class

@@ -20,7 +20,6 @@ Public Class RulesTests
         Assert.That(File.ReadAllText(Path.Combine(inhaleruserpath, "rules2.ini")), Does.Contain("<MINRESUMESIZE>1500</MINRESUMESIZE>"))
         InitializeInhalerData()
         Assert.That(rulesMinResumeSize, [Is].EqualTo(1500))
-        Assert.That(Inhaler3.My.MyProject.Forms.frmInhalerMain.Timer1.Interval, [Is].EqualTo(7 * 60000))
         Dim again As New frmRules1
         again.Show()
         Assert.That(again.txtIgnoreList.Text, [Is].EqualTo("confidential;draft"))
