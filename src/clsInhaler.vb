@@ -8,8 +8,9 @@ Public Class clsInhaler(Of T)
 End Class
 
 ''' <summary>
-''' A client's own database: the caller hands in its SqlConnection, and the stored procedures run
-''' on it.
+''' A client's own database: the caller hands in its SqlConnection, which a job reads from. The
+''' stored procedures run on a connection of their own, cloned from it, that OpenConnections opens
+''' and CloseConnections closes, so a reader on cnnDatabase stays open.
 ''' </summary>
 Public Class clsInhalerClient
     Public AssignedUser As String
@@ -17,20 +18,24 @@ Public Class clsInhalerClient
 
     Public Class clsConnectionData
         Public cnnDatabase As SqlConnection
+        Public cnnProcedures As SqlConnection
     End Class
 
     Public Sub OpenConnections()
-        If ioConnectionData.cnnDatabase.State <> ConnectionState.Open Then ioConnectionData.cnnDatabase.Open()
+        With ioConnectionData
+            If .cnnProcedures Is Nothing Then .cnnProcedures = CType(CType(.cnnDatabase, ICloneable).Clone(), SqlConnection)
+            If .cnnProcedures.State <> ConnectionState.Open Then .cnnProcedures.Open()
+        End With
     End Sub
 
     Public Sub CloseConnections()
-        ioConnectionData.cnnDatabase.Close()
+        If ioConnectionData.cnnProcedures IsNot Nothing Then ioConnectionData.cnnProcedures.Close()
     End Sub
 
     ''' <summary>Runs the stored procedure with its argument list, as in EXEC [name] arguments.</summary>
     Public Sub ExecuteSP(ByVal arguments As String, ByVal procedure As String, ByVal openConnection As Boolean)
         If openConnection Then OpenConnections()
-        sqlExecuteNonQuery(ioConnectionData.cnnDatabase, "EXEC [" & procedure & "] " & arguments)
+        sqlExecuteNonQuery(ioConnectionData.cnnProcedures, "EXEC [" & procedure & "] " & arguments)
     End Sub
 
     Public Sub ExecuteSPCented(ByVal procedure As String, ByVal arguments As String, ByVal openConnection As Boolean)
