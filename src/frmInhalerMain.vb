@@ -8,6 +8,17 @@ Friend Class frmInhalerMain
 
     Private startHidden As Boolean
 
+    ''' <summary>-hide is taken before the window is made: under Mono, ShowInTaskbar set once the
+    ''' window exists makes a new window and leaves the old one on the screen, empty.</summary>
+    Public Sub New()
+        InitializeComponent()
+        startHidden = InStr(Command(), "-hide", CompareMethod.Text) > 0
+        If startHidden Then
+            ShowInTaskbar = False
+            WindowState = FormWindowState.Minimized
+        End If
+    End Sub
+
     Private Sub frmInhalerMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         apppath = Application.StartupPath
         inhalerapppath = apppath
@@ -37,12 +48,6 @@ Friend Class frmInhalerMain
         NotifyIcon1.Icon = Me.Icon
         NotifyiconClose = NotifyIcon1
         Show_Settings()
-
-        startHidden = InStr(Command(), "-hide", CompareMethod.Text) > 0
-        If startHidden Then
-            ShowInTaskbar = False
-            WindowState = FormWindowState.Minimized
-        End If
         If mainmonitoringenabled Then Set_Monitoring(True)
     End Sub
 
