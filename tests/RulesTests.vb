@@ -69,6 +69,48 @@ Public Class RulesTests
     End Sub
 
     <Test>
+    Public Sub MappingWithADatabaseOfItsOwnSignsInAndImportsIntoIt()
+        Using server As New ServerProcess(tls:=True)
+            Dim beta As String = Path.Combine(server.DataFolder, "databases", "beta")
+            Directory.CreateDirectory(beta)
+            File.WriteAllText(Path.Combine(beta, "users.txt"), "CD:cdpw" & vbLf)
+            Dim files As String = NewTempFolder()
+            File.WriteAllText(Path.Combine(files, "b.txt"), ResumeText("b@example.com"))
+            Dim rules As New frmRules1
+            rules.Show()
+            Dim map As New frmUserMap With {.opener = rules, .FilterIndex = rules.lstFolderNames.Items.Count, .EditMode = "ADD"}
+            map.Show()
+            map.txtFolder.Text = files
+            map.txtUserID.Text = "CD"
+            ' The person pastes the database's link in the sign-in window once it has opened.
+            Dim ticks As Integer = 0
+            Dim typist As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler typist.Tick, Sub()
+                                        ticks += 1
+                                        Dim asp = Application.OpenForms.OfType(Of frmASP)().FirstOrDefault()
+                                        If asp Is Nothing OrElse asp.Timer2.Enabled Then Exit Sub
+                                        If ticks > 100 Then asp.Close()
+                                        If asp.txtURL.Text.Contains("uid=") Then Exit Sub
+                                        asp.txtURL.Text = "localhost/pcr.asp?uid=beta"
+                                        asp.cmdGO.PerformClick()
+                                    End Sub
+            map.SSTab1.SelectedIndex = 1
+            map.cmdASP.PerformClick()
+            typist.Dispose()
+            Assert.That(map.lblDatabaseText.Text, [Is].EqualTo("beta"))
+            map.Command1.PerformClick()
+            rules.Close()
+            InitializeInhalerData()
+            mainMonitorRules = True
+            Inhale_All(Connection(server))
+            Assert.That(server.Resumes(), [Is].Empty)
+            Dim held = Directory.GetDirectories(Path.Combine(beta, "resumes"))
+            Assert.That(held.Length, [Is].EqualTo(1), ActivityText())
+            Assert.That(File.ReadAllText(Path.Combine(held(0), "fields.xml")), Does.Contain("<WrittenBy>CD</WrittenBy>"))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub FilterAndMappingNumbersStopAtTheFirstGap()
         importfiltersxml = "<IMPORTFILTER0><Name>A</Name></IMPORTFILTER0><IMPORTFILTER1><Name>B</Name></IMPORTFILTER1><IMPORTFILTER3><Name>D</Name></IMPORTFILTER3>"
         emailspecsxml = "<EMAILFILTER0><ASSIGN>X</ASSIGN></EMAILFILTER0><EMAILFILTER2><ASSIGN>Z</ASSIGN></EMAILFILTER2>"

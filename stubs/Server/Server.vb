@@ -214,17 +214,27 @@ Module Server
         End Using
     End Function
 
-    ''' <summary>The sign-in page: JSON with a new web token for a user of the database, else a page that is not JSON.</summary>
+    ''' <summary>The sign-in page, where a person signs in: JSON with a new web token, else a page
+    ''' that is not JSON. The database is the one "database" names, else the one "uid" names, else
+    ''' the one that holds the user "username" names (or the only one there is); the user is that
+    ''' one where the database holds it, else the database's first user.</summary>
     Function SignIn(ByVal target As String) As String
         Dim query = Web.HttpUtility.ParseQueryString(New Uri("http://x" & target).Query)
         Dim user As String = If(query("username"), "")
-        Dim candidates = Directory.GetDirectories(Path.Combine(DataRoot, "databases")).Where(Function(d) Users(d).ContainsKey(user)).ToList()
-        If Not String.IsNullOrEmpty(query("database")) Then candidates = candidates.Where(Function(d) Path.GetFileName(d) = query("database").ToLowerInvariant()).ToList()
-        If user = "" OrElse candidates.Count <> 1 Then Return "<html><body>Sign-in failed for " & Web.HttpUtility.HtmlEncode(user) & ".</body></html>"
-        Dim db As String = Path.GetFileName(candidates(0))
+        Dim named As String = If(query("database"), "")
+        Dim db As String = DatabaseFolder(If(named = "", If(query("uid"), ""), named))
+        If db Is Nothing AndAlso named = "" Then
+            Dim all = Directory.GetDirectories(Path.Combine(DataRoot, "databases"))
+            Dim holding = all.Where(Function(d) Users(d).ContainsKey(user)).ToArray()
+            If holding.Length = 0 AndAlso all.Length = 1 Then holding = all
+            If holding.Length = 1 Then db = holding(0)
+        End If
+        Dim login As String = user
+        If db IsNot Nothing AndAlso Not Users(db).ContainsKey(user) Then login = Users(db).Keys.FirstOrDefault()
+        If db Is Nothing OrElse login Is Nothing Then Return "<html><body>Sign-in failed for " & Web.HttpUtility.HtmlEncode(user) & ".</body></html>"
         Dim token As String = Guid.NewGuid().ToString("N")
-        System.IO.File.AppendAllText(TokenFile(), token & "|" & db & "|" & user.ToLowerInvariant() & vbLf)
-        Return "{""login"":""" & user & """,""UID"":""" & db & """,""WebToken"":""" & token & """,""SessionId"":""" & Guid.NewGuid().ToString("N") & """,""ControlsVersion"":""1"",""CssVersion"":""1"",""Host"":""""}"
+        System.IO.File.AppendAllText(TokenFile(), token & "|" & Path.GetFileName(db) & "|" & login.ToLowerInvariant() & vbLf)
+        Return "{""login"":""" & login & """,""UID"":""" & Path.GetFileName(db) & """,""WebToken"":""" & token & """,""SessionId"":""" & Guid.NewGuid().ToString("N") & """,""ControlsVersion"":""1"",""CssVersion"":""1"",""Host"":""""}"
     End Function
 
     Function MailRoot(ByVal db As String) As String
