@@ -89,7 +89,7 @@ Public Class RulesTests
                                         ticks += 1
                                         Dim asp = Application.OpenForms.OfType(Of frmASP)().FirstOrDefault()
                                         If asp Is Nothing OrElse asp.Timer2.Enabled Then Exit Sub
-                                        If ticks > 100 Then asp.Close()
+                                        If ticks > 100 Then asp.Close() : Exit Sub
                                         If asp.txtURL.Text.Contains("uid=") Then Exit Sub
                                         asp.txtURL.Text = "localhost/pcr.asp?uid=beta"
                                         asp.cmdGO.PerformClick()

@@ -229,12 +229,13 @@ Module Server
             If holding.Length = 0 AndAlso all.Length = 1 Then holding = all
             If holding.Length = 1 Then db = holding(0)
         End If
-        Dim login As String = user
-        If db IsNot Nothing AndAlso Not Users(db).ContainsKey(user) Then login = Users(db).Keys.FirstOrDefault()
-        If db Is Nothing OrElse login Is Nothing Then Return "<html><body>Sign-in failed for " & Web.HttpUtility.HtmlEncode(user) & ".</body></html>"
+        Dim known = If(db Is Nothing, New Dictionary(Of String, String), Users(db))
+        Dim login As String = If(known.ContainsKey(user), user, known.Keys.FirstOrDefault())
+        If login Is Nothing Then Return "<html><body>Sign-in failed for " & Web.HttpUtility.HtmlEncode(user) & ".</body></html>"
+        Dim id As String = Path.GetFileName(db)
         Dim token As String = Guid.NewGuid().ToString("N")
-        System.IO.File.AppendAllText(TokenFile(), token & "|" & Path.GetFileName(db) & "|" & login.ToLowerInvariant() & vbLf)
-        Return "{""login"":""" & login & """,""UID"":""" & Path.GetFileName(db) & """,""WebToken"":""" & token & """,""SessionId"":""" & Guid.NewGuid().ToString("N") & """,""ControlsVersion"":""1"",""CssVersion"":""1"",""Host"":""""}"
+        System.IO.File.AppendAllText(TokenFile(), token & "|" & id & "|" & login.ToLowerInvariant() & vbLf)
+        Return "{""login"":""" & login & """,""UID"":""" & id & """,""WebToken"":""" & token & """,""SessionId"":""" & Guid.NewGuid().ToString("N") & """,""ControlsVersion"":""1"",""CssVersion"":""1"",""Host"":""""}"
     End Function
 
     Function MailRoot(ByVal db As String) As String
