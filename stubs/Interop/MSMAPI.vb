@@ -30,6 +30,14 @@ Namespace MSMAPI
                 Sessions(lastId) = box
             End SyncLock
         End Sub
+
+        ''' <summary>Ends the session: its id no longer fetches.</summary>
+        Public Sub SignOff()
+            SyncLock Sessions
+                If Not Sessions.Remove(SessionID) Then Throw New InvalidOperationException("Not logged on")
+            End SyncLock
+            _SessionID = 0
+        End Sub
     End Class
 
     Public Class MAPIMessages

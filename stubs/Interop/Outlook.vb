@@ -126,7 +126,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Public ReadOnly Property Items As Items
             Get
                 Dim files = Directory.GetFiles(FolderPath, "*.eml").OrderBy(Function(f) f, StringComparer.Ordinal)
-                Return New Items(files.Select(Function(f) MailItem.FromFile(app, f, True)).ToList())
+                Return New Items(files.Select(Function(f) If(TypeOf MimeMessage.Load(f).Body Is MultipartReport, New ReportItem, CObj(MailItem.FromFile(app, f, True)))).ToList())
             End Get
         End Property
     End Class
@@ -177,10 +177,11 @@ Namespace Microsoft.Office.Interop.Outlook
         End Function
     End Class
 
+    ''' <summary>A folder's items: mail items, and delivery reports (a MIME multipart/report) as ReportItem.</summary>
     Public Class Items
-        Private ReadOnly list As List(Of MailItem)
+        Private ReadOnly list As List(Of Object)
 
-        Friend Sub New(ByVal list As List(Of MailItem))
+        Friend Sub New(ByVal list As List(Of Object))
             Me.list = list
         End Sub
 
@@ -190,7 +191,7 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As MailItem
+        Default Public ReadOnly Property Item(ByVal index As Integer) As Object
             Get
                 Return list(index - 1)
             End Get
@@ -205,10 +206,11 @@ Namespace Microsoft.Office.Interop.Outlook
             Return New Items(list.Where(Function(m) conditions.All(Function(c) Meets(m, c))).ToList())
         End Function
 
-        Private Shared Function Meets(ByVal item As MailItem, ByVal condition As String) As Boolean
+        ''' <summary>An item that lacks the property (a report) meets the condition as if it were empty.</summary>
+        Private Shared Function Meets(ByVal item As Object, ByVal condition As String) As Boolean
             Dim m = Regex.Match(condition.Trim(), "^\[(\w+)\]\s*(<>|<=|>=|=|<|>)\s*'?(.*?)'?$")
             If Not m.Success Then Throw New ArgumentException("Cannot parse the condition " & condition)
-            Dim actual As Object = CallByName(item, m.Groups(1).Value, CallType.Get)
+            Dim actual As Object = If(TypeOf item Is MailItem, CallByName(item, m.Groups(1).Value, CallType.Get), Nothing)
             Dim wanted As String = m.Groups(3).Value
             Dim cmp As Integer
             If IsNumeric(wanted) Then
@@ -327,6 +329,10 @@ Namespace Microsoft.Office.Interop.Outlook
             filePath = target
             Return Me
         End Function
+    End Class
+
+    ''' <summary>A delivery report; the program reads nothing of it.</summary>
+    Public Class ReportItem
     End Class
 
     Public Class Attachments

@@ -89,7 +89,7 @@ Module Server
                         reply = Handle(Latin.GetString(body))
                     End If
                 End SyncLock
-                Dim bytes() As Byte = Latin.GetBytes(reply)
+                Dim bytes() As Byte = If(contentType = "text/xml", Latin, Encoding.UTF8).GetBytes(reply)
                 Dim header As Byte() = Latin.GetBytes("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: " & contentType & vbCrLf & "Content-Length: " & bytes.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
                 stream.Write(header, 0, header.Length)
                 stream.Write(bytes, 0, bytes.Length)
@@ -153,7 +153,7 @@ Module Server
             Case "CREATE"
                 If db Is Nothing Then Return "<CODE>50</CODE>"
                 If problem <> "" Then Return "<CODE>0</CODE><Itemstatus><Description>" & problem & "</Description></Itemstatus>"
-                Return "<CODE>200</CODE><DUPLICATE>" & If(StoreResume(db, Field("Payload", xml), Field("WrittenBy", xml)), "YES", "NO") & "</DUPLICATE>"
+                Return "<CODE>200</CODE><DUPLICATE>" & If(StoreResume(db, CData(Field("Payload", xml)), Field("WrittenBy", xml)), "YES", "NO") & "</DUPLICATE>"
         End Select
         If problem <> "" Then Return "<CODE>0</CODE><Itemstatus><Description>" & problem & "</Description></Itemstatus>"
         Select Case action
@@ -181,6 +181,11 @@ Module Server
                 Return VerifyUpdate(db, Field("Payload", xml))
         End Select
         Return "<CODE>0</CODE><Itemstatus><Description>unknown action " & action & "</Description></Itemstatus>"
+    End Function
+
+    ''' <summary>The text of the CDATA sections in an element, as an XML parser reads it: each ends at its first "]]&gt;".</summary>
+    Function CData(ByVal content As String) As String
+        Return String.Concat(Regex.Matches(content, "<!\[CDATA\[(.*?)\]\]>", RegexOptions.Singleline).Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Function
 
     ''' <summary>Keeps the posted résumé and tells whether its candidate (by e-mail address) was held already.</summary>
