@@ -241,11 +241,11 @@ Module Globals
         lngMemo = 1
         lngMemoLen = 0
         While True
-            lngMemo = InStr(1, ReplaceAll, strSearchFor, vbTextCompare) > 0
-            If lngMemo = lngMemoLen Then Exit While
+            lngMemo = InStr(1, ReplaceAll, strSearchFor, vbTextCompare)
+            If lngMemo = 0 Then Exit While
             lngMemoLen = lngMemo
             ReplaceAll = Replace(ReplaceAll, strSearchFor, strReplaceWith, , , vbTextCompare)
-            i = i
+            i += 1
             If i > 10000 Then Exit While
         End While
     End Function
@@ -1231,6 +1231,7 @@ errjump:
         p = System.Diagnostics.Process.Start(psi)
         If Not p.WaitForExit(wait_timeout) Then
             p.Kill()
+            p.WaitForExit()
         End If
         Exec_And_Wait = p.ExitCode
         p.Close()

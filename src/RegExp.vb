@@ -51,13 +51,13 @@ Friend Class RegExp
     ''' <summary>
     ''' Strips /pattern/flags: "/ab+/gi" gives pattern "ab+" and flags "gi". Only "i" (adds
     ''' IgnoreCase) and "g" are read; other flags are ignored. Returns True only when "g" is
-    ''' present. Patterns not starting with "/" pass through unchanged.
+    ''' present. Patterns not starting with "/", or with no closing "/", pass through unchanged.
     ''' </summary>
     Private Function check_pattern(ByRef pattern As String, ByRef options As System.Text.RegularExpressions.RegexOptions) As Boolean
         If Left(pattern, 1) = "/" Then
             ' The last slash ends the pattern, so slashes inside it are kept.
             Dim from As Integer = InStrRev(pattern, "/")
-            If from > 0 Then
+            If from > 1 Then
                 Dim modifiers As String = Mid(pattern, from + 1) 'instrREV loopt van einde naar begin
                 pattern = Mid(pattern, 2, from - 2)
                 If modifiers.Contains("i") Then options = options Or System.Text.RegularExpressions.RegexOptions.IgnoreCase

@@ -107,7 +107,7 @@ Friend Class clsPCRTXT32
                             DocText = TextToRTF(DocText)
                             frmt = DOC_FORMAT_ENUM.RTF_FORMAT
                         Case (DOC_FORMAT_ENUM.HTML_FORMAT)
-                            DocText = "<html><body>" & DocText & "</body></html>"
+                            DocText = "<html><body>" & Ns_Common.HTMLEncode(DocText) & "</body></html>"
                             frmt = DOC_FORMAT_ENUM.HTML_FORMAT
                         Case (DOC_FORMAT_ENUM.RTF_FORMAT)
                             DocText = TextToRTF(DocText)
@@ -271,6 +271,9 @@ L1:
                 If FallbackToWord Then
                     ' Output counts as RTF only when, after trimming, it starts with {\rtf1.
                     If Left(Trim(outputText), 6) <> "{\rtf1" Then
+                        ' Word reads the document from a file, so the DOC data is saved first.
+                        filename = ConvertPath & "\convert\" & newFilename & ".doc"
+                        Save_File(filename, DocText)
                         outputText = WordToRTF_Automation(filename)
                         If Left(Trim(outputText), 6) <> "{\rtf1" Then
                             outputText = WordToRTF_Automation(filename)
@@ -936,7 +939,7 @@ L0:
             If txt = HTML_MARKER And intag = 0 Then
                 nextpos = i
             Else
-                If txt = "&" Then
+                If txt = "&" And intag = 0 Then
                     If Mid(doc, i, 6) = "&nbsp;" Then
                         ' For an entity, i jumps to its closing semicolon and the entity itself is
                         ' saved as a tag.
@@ -1464,7 +1467,7 @@ skip_save_tag:
                 replacements(0).name = "amp;"
                 replacements(0).replace = "&"
                 replacements(1).name = "quot;"
-                replacements(1).replace = "\"""
+                replacements(1).replace = """"
                 replacements(2).name = "nbsp;"
                 replacements(2).replace = " "
                 replacements(3).name = "szlig;"
@@ -1474,7 +1477,7 @@ skip_save_tag:
                 replacements(5).name = "#189;"
                 replacements(5).replace = "1/2"
                 replacements(6).name = "#163;"
-                replacements(6).replace = "<="
+                replacements(6).replace = ChrW(163)
                 replacements(7).name = "acute;"
                 replacements(7).replace = ""
                 replacements(8).name = "grave;"
@@ -1488,7 +1491,7 @@ skip_save_tag:
                 replacements(12).name = "ring;"
                 replacements(12).replace = ""
                 replacements(13).name = "#9;"                                     'tab
-                replacements(13).replace = "\t"
+                replacements(13).replace = vbTab
             End If
 
             For i = 0 To Len(src) - 1
@@ -1496,7 +1499,7 @@ skip_save_tag:
                     ' A < followed by a space is not taken as a tag start, so "a < b" keeps its
                     ' text. OpenHTML counts open tags and is reset to 0 by a > that is not
                     ' preceded by a space.
-                    If InsideScriptOremil < 1 AndAlso Not (src.Chars(i + 1) = " ") Then OpenHTML += 1
+                    If InsideScriptOremil < 1 AndAlso Not (Mid(src, i + 2, 1) = " ") Then OpenHTML += 1
 
                     ' InsideScriptOremil counts nested elements that are not displayed: title,
                     ' xml, script, noscript, noframes, comment, iframe, style, applet and object.

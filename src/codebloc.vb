@@ -43,6 +43,7 @@ Friend Class codebloc
         Set(ByVal value As String)
             ReDim ssource(0)
             ssource(0) = value
+            scid = 1
         End Set
     End Property
     Public Property nocache As Boolean
@@ -112,7 +113,7 @@ Friend Class codebloc
                 Return "text/plain;charset=UTF-8"
             Case "BMP"
                 Return "image/bmp"
-            Case "JPG", "PEG"
+            Case "JPG", "PEG", "JPEG"
                 Return "image/jpeg"
             Case "GIF"
                 Return "image/gif"
@@ -126,7 +127,7 @@ Friend Class codebloc
                 Return "text/plain;charset=UTF-8" 'better than application/vnd.ms-excel, which attach instead of inlining
             Case "PDF"
                 Return "application/pdf"
-            Case "IFF"
+            Case "IFF", "TIFF"
                 Return "image/tiff"
             Case Else
                 Return "application/download"

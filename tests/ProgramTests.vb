@@ -41,6 +41,18 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub TextHelpersKeepTheTextTheyAreGiven()
+        Assert.That(ReplaceAll("a    b", "  ", " "), [Is].EqualTo("a b"))
+        Assert.That(Ns_Common.QPDecode("line" & vbCrLf & "..dot"), [Is].EqualTo("line" & vbCrLf & ".dot"))
+        Dim bloc As New codebloc
+        bloc.HTMLsource = "first "
+        bloc.Send("second", "")
+        Assert.That(bloc.HTMLsource, [Is].EqualTo("first second"))
+        Dim spell As String = New clsPCRTXT32(inhalerapppath, inhaleruserpath).Spell_Encode("<a title=""x &gt; y"">link</a>")
+        Assert.That(spell, Does.Contain("link").And.Not.Contain("y"""))
+    End Sub
+
+    <Test>
     Public Sub PostXmlDataAnswersEmptyWhenTheServerIsAway()
         Assert.That(PostXMLData("<ACTION>TEST</ACTION>", "http://localhost:1/pcrbin/inhale2.exe", 5), [Is].EqualTo(""))
     End Sub

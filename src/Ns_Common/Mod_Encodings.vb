@@ -31,10 +31,10 @@ Module Mod_Encodings
         Return URLEncode(s)
     End Function
 
-    ''' <summary> Convert a string to a URL encoded string. First convert to UTF8, then pass to HttpUtility </summary>
+    ''' <summary> Convert a string to a URL encoded string: HttpUtility encodes it as UTF8 </summary>
     Public Function URLEncode(str As String) As String
         On Error Resume Next
-        URLEncode = HttpUtility.UrlEncode(UTF16ToUTF8(str, CP_UTF8))
+        URLEncode = HttpUtility.UrlEncode(str, Encoding.UTF8)
     End Function
 
     ''' <summary> Decode a URL encoded string. Note, the '+' sign will be converted to a space. Only use this
@@ -269,7 +269,6 @@ Module Mod_Encodings
                 If inbuf(pos) = "." Then
                     If pos > 0 AndAlso Len(inbuf) > pos + 1 Then
                         If inbuf(pos - 1) = vbLf AndAlso inbuf(pos + 1) = "." Then
-                            pos += 1
                             Continue For
                         End If
                     End If
