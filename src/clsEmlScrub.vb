@@ -67,6 +67,7 @@ GetEmailBatch:
         GoTo GetEmailBatch
 
 cleanup:
+        dta.Close()
 
     End Sub
 

@@ -129,8 +129,9 @@ Class clsEmlVerify
                 End Select
             End If
         Finally
-            ' This runs even when the walk throws. Each recursive lookup frees its own list.
-            DnsRecordListFree(recTypePtr, 0)
+            ' This runs even when the walk throws. Each recursive lookup frees its own list; free type
+            ' 1 frees every record of the list.
+            DnsRecordListFree(recTypePtr, 1)
         End Try
 
         Return alco
@@ -241,7 +242,7 @@ Class clsEmlVerify
                     If testconnection Then
                         Do While Not IsValidSMTPResponse(strResponse)
                             If Winsock.BytesReceived > 0 Then
-                                strResponse = Winsock.getData()
+                                strResponse &= Winsock.getData()
                             End If
                             If Winsock.state <> 7 Then Exit Do
                             If Now > to_record Then Exit Do
@@ -257,7 +258,7 @@ Class clsEmlVerify
                     strResponse = ""
                     Do While Not IsValidSMTPResponse(strResponse)
                         If Winsock.BytesReceived > 0 Then
-                            strResponse = Winsock.getData()
+                            strResponse &= Winsock.getData()
                         End If
 
                         'give socket timeout in case is server hangs
@@ -279,7 +280,7 @@ Class clsEmlVerify
                     strResponse = ""
                     Do While Not IsValidSMTPResponse(strResponse)
                         If Winsock.BytesReceived > 0 Then
-                            strResponse = Winsock.getData()
+                            strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
                         If Now > to_record Then Err.Raise(1, , "Server Timed Out2.")
@@ -294,7 +295,7 @@ Class clsEmlVerify
                     strResponse = ""
                     Do While Not IsValidSMTPResponse(strResponse)
                         If Winsock.BytesReceived > 0 Then
-                            strResponse = Winsock.getData()
+                            strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
                         If Now > to_record Then Err.Raise(1, , "Server Timed Out3.")
@@ -311,7 +312,7 @@ Class clsEmlVerify
                     Winsock.sendData("RCPT TO: <" & email_address & ">" & vbCrLf)
                     Do While Not IsValidSMTPResponse(strResponse)
                         If Winsock.BytesReceived > 0 Then
-                            strResponse = Winsock.getData()
+                            strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
                         If Now > to_record Then Err.Raise(1, , "Server Timed Out4.")

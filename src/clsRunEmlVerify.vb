@@ -179,8 +179,8 @@ Friend Class clsRunEmlVerify
             Loop
             If CheckForCancel() Then GoTo done
 
-            'Compile verify email list
-            For i = 0 To 999
+            'Compile verify email list: the addresses of this group, at most one per slot
+            For i = 0 To Math.Min(x.Count, 1000) - 1
                 PopulateHash(displaystatus.verifyid(i))
                 pcrhtm.Send("<item" & i + 1 & ">" &
                             "<id>" & displaystatus.verifyid(i) & "</id>" &

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Verification screen. It reloads the sender address and domain from verify.ini and saves them on
 ''' close. Runs start on a background thread, and a monitor thread polls displaystatus once a second
-''' to refresh the display.
+''' to refresh the display. Both touch the controls only through Invoke, on the form's own thread.
 ''' </summary>
 Friend Class frmEmlVerify
     Private monitorthread As System.Threading.Thread
@@ -30,10 +30,6 @@ Friend Class frmEmlVerify
     Private Sub frmEmlVerify_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim xmlstring As String
         Dim newthread As System.Threading.Thread
-
-        ' The monitor and Start_Process set control properties from background threads. With this
-        ' off, those calls do not throw InvalidOperationException under the debugger.
-        Windows.Forms.Form.CheckForIllegalCrossThreadCalls = False
 
         ' Only built when none exists, so status from a run that is still going stays visible when
         ' the form is reopened.
@@ -105,26 +101,30 @@ Friend Class frmEmlVerify
         config.InhaleTypeFile = "FILE"
         config.IntlModeFile = mainIntlFile
 
-        config.VerifyEmailAddress = vrfyaddress.Text
-        config.VerifyDomainName = vrfydomain.Text
+        Invoke(Sub()
+                   config.VerifyEmailAddress = vrfyaddress.Text
+                   config.VerifyDomainName = vrfydomain.Text
 
-        config.VerifyUseCutoff = ckUseCutoff.Checked
-        config.VerifyCutoffDate = dtRecheck.Value
-        config.VerifyGrayList = ckGraylist.Checked
-        config.VerifyBlacklist = ckBlacklist.Checked
-        ' txRetries must hold a number, because CInt throws on empty or non-numeric text. For
-        ' example "3" gives 3 and "2.6" rounds to 3.
-        config.VerifyRetries = CInt(txRetries.Text)
+                   config.VerifyUseCutoff = ckUseCutoff.Checked
+                   config.VerifyCutoffDate = dtRecheck.Value
+                   config.VerifyGrayList = ckGraylist.Checked
+                   config.VerifyBlacklist = ckBlacklist.Checked
+                   ' Val reads the leading number, so "3" gives 3, "2.6" rounds to 3, and empty or
+                   ' non-numeric text gives 0.
+                   config.VerifyRetries = Val(txRetries.Text)
 
-        config.Rollup = configrollup
+                   config.Rollup = configrollup
 
-        btnStop.Enabled = True
-        btnStart.Enabled = False
+                   btnStop.Enabled = True
+                   btnStart.Enabled = False
+               End Sub)
 
         Dim runxx As New clsRunEmlVerify
         runxx.Execute(config)
-        btnStop.Enabled = False
-        btnStart.Enabled = True
+        Invoke(Sub()
+                   btnStop.Enabled = False
+                   btnStart.Enabled = True
+               End Sub)
 
 
     End Sub
@@ -181,67 +181,69 @@ Friend Class frmEmlVerify
             Try
                 If displaystatus Is Nothing Then Exit Do
 
-                If displaystatus.StatusUpdate(0) <> oldsup Then
-                    lblprogress.Text = displaystatus.StatusUpdate(0)
+                Invoke(Sub()
+                           If displaystatus.StatusUpdate(0) <> oldsup Then
+                               lblprogress.Text = displaystatus.StatusUpdate(0)
 
-                    oldsup = displaystatus.StatusUpdate(0)
-                End If
+                               oldsup = displaystatus.StatusUpdate(0)
+                           End If
 
-                For i = 0 To 99
-                    statusmsg = "THREAD " & Format(i, "00") & ": " & displaystatus.threadrandom(i)
-                    inprocess = displaystatus.inprocess(i)
+                           For i = 0 To 99
+                               statusmsg = "THREAD " & Format(i, "00") & ": " & displaystatus.threadrandom(i)
+                               inprocess = displaystatus.inprocess(i)
 
-                    ' The first pass adds the rows in index order, so row i is thread slot i.
-                    If ListView1.Items.Count <= i Then
-                        ListView1.Items.Add(statusmsg, 0)
+                               ' The first pass adds the rows in index order, so row i is thread slot i.
+                               If ListView1.Items.Count <= i Then
+                                   ListView1.Items.Add(statusmsg, 0)
 
-                    Else
-                        newname = statusmsg
-                        If oldproc(i) <> newname & " " & inprocess Then
+                               Else
+                                   newname = statusmsg
+                                   If oldproc(i) <> newname & " " & inprocess Then
 
-                            ' Image 1 is done.jpg, and any other state shows hourglass2.jpg.
-                            If inprocess = "DONE" Then
-                                whichimage = 1
-                            Else
-                                whichimage = 0
-                            End If
-                            ListView1.Items(i).Text = newname
-                            ListView1.Items(i).ImageIndex = whichimage
-                            oldproc(i) = newname & " " & inprocess
+                                       ' Image 1 is done.jpg, and any other state shows hourglass2.jpg.
+                                       If inprocess = "DONE" Then
+                                           whichimage = 1
+                                       Else
+                                           whichimage = 0
+                                       End If
+                                       ListView1.Items(i).Text = newname
+                                       ListView1.Items(i).ImageIndex = whichimage
+                                       oldproc(i) = newname & " " & inprocess
 
 
-                        End If
-                    End If
-                Next
+                                   End If
+                               End If
+                           Next
 
-                ' The buttons follow VerifyStatus every second, overriding what Start_Process and
-                ' btnStop_Click set.
-                If displaystatus.VerifyStatus(0) = "RUNNING" Then
-                    btnStart.Enabled = False
-                    btnStop.Enabled = True
-                Else
-                    btnStart.Enabled = True
-                    btnStop.Enabled = False
-                End If
+                           ' The buttons follow VerifyStatus every second, overriding what Start_Process and
+                           ' btnStop_Click set.
+                           If displaystatus.VerifyStatus(0) = "RUNNING" Then
+                               btnStart.Enabled = False
+                               btnStop.Enabled = True
+                           Else
+                               btnStart.Enabled = True
+                               btnStop.Enabled = False
+                           End If
 
-                ' The bar is shown only when both counts are positive, so Maximum is never set to
-                ' 0.
-                If displaystatus.TotalCount(0) > 0 And displaystatus.ProcessedCount(0) > 0 Then
-                    PrMeter.Visible = True
-                Else
-                    PrMeter.Visible = False
-                End If
+                           ' The bar is shown only when both counts are positive, so Maximum is never set to
+                           ' 0.
+                           If displaystatus.TotalCount(0) > 0 And displaystatus.ProcessedCount(0) > 0 Then
+                               PrMeter.Visible = True
+                           Else
+                               PrMeter.Visible = False
+                           End If
 
-                If PrMeter.Visible = True Then
-                    PrMeter.Maximum = displaystatus.TotalCount(0)
-                    ' Clamped because a Value above Maximum throws ArgumentOutOfRangeException.
-                    ' For example, 105 processed of 100 shows a full bar.
-                    If displaystatus.ProcessedCount(0) > displaystatus.TotalCount(0) Then
-                        PrMeter.Value = PrMeter.Maximum
-                    Else
-                        PrMeter.Value = displaystatus.ProcessedCount(0)
-                    End If
-                End If
+                           If PrMeter.Visible = True Then
+                               PrMeter.Maximum = displaystatus.TotalCount(0)
+                               ' Clamped because a Value above Maximum throws ArgumentOutOfRangeException.
+                               ' For example, 105 processed of 100 shows a full bar.
+                               If displaystatus.ProcessedCount(0) > displaystatus.TotalCount(0) Then
+                                   PrMeter.Value = PrMeter.Maximum
+                               Else
+                                   PrMeter.Value = displaystatus.ProcessedCount(0)
+                               End If
+                           End If
+                       End Sub)
 
                 Globals.DoEvents()
 
