@@ -22,13 +22,14 @@ Friend Class frmASP
         Try
             Web1.Source = SplitPCRurl()
         Catch
+            MsgBox("Could not open " & txtURL.Text)
         End Try
     End Sub
 
     Function SplitPCRurl() As Uri
         Dim sTmp As String = ""
         Try
-            If Len(sURL) = 0 Then
+            If Len(sURL) = 0 Or LCase(sURL) = "about:blank" Then
                 sTmp = "about:blank"
             Else
                 sURL = TrimWhitespace(sURL)
@@ -111,6 +112,8 @@ Friend Class frmASP
                 System.Diagnostics.Process.GetProcessById(pid).CloseMainWindow()
                 Dim arr() As String = {"[]"}
                 Dim words As String() = txt.Split(arr, StringSplitOptions.None)
+                ' Fields the caption leaves out are read as empty.
+                If UBound(words) < 4 Then ReDim Preserve words(4)
                 Timer1.Enabled = False
                 If words(4) = "LINK" Then
                     Web1.ExecuteScriptAsync("linkOauthAccount('" & EscQuotes(words(1)) & "'," & JsonValue(words(2)) & ",'" & EscQuotes(words(3)) & "');")

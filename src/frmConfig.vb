@@ -61,19 +61,21 @@ Class frmconfig
         Try
 
 
-            Dim filesizer As Integer = FileLen(inhaleruserpath & "\inhaler2.ini")
+            Dim filesizer As Integer
             Dim creatini As Boolean
-            If Err.Number <> 0 Then
-                creatini = True
-            Else
+            ' FileLen throws when the file does not exist yet (first run).
+            Try
+                filesizer = FileLen(inhaleruserpath & "\inhaler2.ini")
                 creatini = False
-            End If
+            Catch
+                creatini = True
+            End Try
 
-            ' The comparison is case-sensitive. A configurl without a lowercase "http" leaves the
-            ' labels at "(not configured)".
-            If InStr(1, configurl, "http", CompareMethod.Binary) > 0 Then
+            ' The comparison is case-sensitive. A configurl without a lowercase "http", or one
+            ' that is not a well-formed address, leaves the labels at "(not configured)".
+            Dim theuri As Uri = Nothing
+            If InStr(1, configurl, "http", CompareMethod.Binary) > 0 AndAlso Uri.TryCreate(configurl, UriKind.Absolute, theuri) Then
 
-                Dim theuri As Uri = New Uri(configurl)
                 lblHostnameText.Text = theuri.Host
                 lblUsernameText.Text = configlogin
                 lblDatabaseText.Text = configdatabaseid

@@ -34,6 +34,8 @@ Friend Class frmMapiList
 
                 If XMLnodes.Item(nodecount).DefaultItemType = Outlook.OlItemType.olMailItem Then
 
+                    ' A folder with a blank name gets no node, and its subfolders are not listed.
+                    mychildnode = Nothing
                     If treefolder Is Nothing Then
                         If Len(tagtext) > 0 And Len(tagvalue) > 0 Then
                             mychildnode = TreeView1.Nodes.Add(tagtext, tagvalue)
@@ -43,7 +45,7 @@ Friend Class frmMapiList
                             mychildnode = treefolder.Nodes.Add(tagtext, tagvalue)
                         End If
                     End If
-                    If XMLnodes.Item(nodecount).Folders.Count > 0 Then
+                    If XMLnodes.Item(nodecount).Folders.Count > 0 And mychildnode IsNot Nothing Then
                         Recurse_Dropdown(XMLnodes.Item(nodecount).Folders, mychildnode)
                     End If
                     ' Checked at every level, so a cancel stops the nested calls as well as this

@@ -323,7 +323,6 @@ Friend Class frmRules1
         lstFilters.SetSelected(0, True)
         If lstFilters.Items.Count = 0 Then
             txtContains.Text = ""
-            txtIgnoreList.Text = ""
             cmbFilterIdentifier.Text = ""
         End If
 

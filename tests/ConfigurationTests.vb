@@ -13,6 +13,21 @@ Public Class ConfigurationTests
             Dim test As String = "<ACTION>TEST</ACTION><Sender><Id>demo</Id><Credential type=""clear""></Credential><Username>jane</Username><Webtoken>" & asp.Response.WebToken & "</Webtoken></Sender>"
             Assert.That(PostXMLData(test, "https://localhost/pcrbin/inhale2.exe", 60), Does.StartWith("DATABASE"))
             Assert.That(PostXMLData(test.Replace(asp.Response.WebToken, "forged"), "https://localhost/pcrbin/inhale2.exe", 60), Does.Not.StartWith("DATABASE"))
+            Dim blank As New frmASP
+            ' A message that the address could not be opened is answered, so the checks below tell.
+            Dim answer As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            Dim ok = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "OK")
+                                            If ok IsNot Nothing Then ok.PerformClick() : Exit Sub
+                                        Next
+                                    End Sub
+            blank.Show()
+            blank.OpenURL()
+            answer.Dispose()
+            Assert.That(blank.txtURL.Text, [Is].EqualTo("about:blank"))
+            Assert.That(blank.Web1.Source.AbsoluteUri, [Is].EqualTo("about:blank"))
+            blank.Close()
 
             Dim picker As New frmDropdown With {.DropdownType = "ROLLUP", .DropdownCaption = "Rollup"}
             picker.Opener = New modInhalerRun.clsInhalerInfoStructure With {.DatabaseURL = "https://localhost", .DatabaseId = "demo", .DatabaseUser = "jane", .WebToken = asp.Response.WebToken}
@@ -23,6 +38,19 @@ Public Class ConfigurationTests
             Assert.That(ParseXML("code", picker.selecteditem), [Is].EqualTo("14"))
             Assert.That(ParseXML("description", picker.selecteditem), [Is].EqualTo("Engineering"))
         End Using
+    End Sub
+
+    <Test>
+    Public Sub FirstRunShowsTheSettingsInMemoryAndKeepsThem()
+        StartProgram()
+        configmapiprofile = "jobs"
+        configurl = "https://local host"
+        Dim cfg As New frmconfig
+        cfg.Show()
+        Assert.That(cfg.tbMAPIProfile.Text, [Is].EqualTo("jobs"))
+        Assert.That(cfg.lblHostnameText.Text, [Is].EqualTo("(not configured)"))
+        cfg.Close()
+        Assert.That(File.ReadAllText(Path.Combine(inhaleruserpath, "inhaler2.ini")), Does.Contain("<MAPIPROFILE>jobs</MAPIPROFILE>"))
     End Sub
 
     <Test>
