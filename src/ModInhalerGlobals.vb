@@ -370,15 +370,15 @@ Module ModInhalerGlobals
                         massconsult = False
                     End If
 
-                    ' With ';' separators every non-blank term is tested and each result
-                    ' overwrites match, so the outcome follows the last non-blank term tried.
+                    ' With ';' separators every non-blank term must match (AND); the first term
+                    ' that does not rejects this filter.
                     If (massconsult) Then
                         xx = Split(e, ";")
                         For ss = LBound(xx) To UBound(xx)
                             If (Len(Trim(xx(ss))) > 0) Then
                                 out = regex.RegMatch(0, filtersearch, "/" & FixRegEx(xx(ss)) & "/i")
                                 If (out > -1) Then match = True
-                                If (out = -1) Then match = False
+                                If (out = -1) Then match = False : Exit For
                             End If
                         Next
                         If (match = True) Then filterarraymatch = i

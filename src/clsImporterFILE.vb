@@ -43,6 +43,7 @@ Friend Class clsImporterFILE
                     Recursive(localinhalerinfo.InhaleFolderFile)
                     If statusUpdater.InhaleCount > 0 Then statusUpdater.UpdateActivityLog("Resume Group Processed. [" & statusUpdater.InhaleCount & "] Items Total")
                     statusUpdater.ResetStatus()
+                    Execute = True
                 End If
             End If
         Catch ex As Exception

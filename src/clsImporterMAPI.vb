@@ -141,6 +141,7 @@ Friend Class clsImporterMAPI
                             KillFile(strFilePath, False)
                         Catch
                             statusUpdater.UpdateActivityLog("ERROR: Sub ProcessAttachments Could not open file: " & strFilePath)
+                            strFullText = ""
                         End Try
                         ' A later cover letter in the same message replaces an earlier one on the
                         ' processor.
@@ -206,8 +207,15 @@ Friend Class clsImporterMAPI
     End Sub
 
 
+    ''' <summary>
+    ''' Signs off the session Initialize_MAPI opened. A failed sign-off is only logged.
+    ''' </summary>
     Public Sub Close() Implements intpcrinterfaces.PCRImport.Close
-
+        Try
+            MAPISession1.SignOff()
+        Catch
+            statusUpdater.UpdateActivityLog("ERROR: Sub Close " & Err.Description)
+        End Try
     End Sub
 
     Public Function Execute(ByVal localinhalerinfo As modInhalerRun.clsInhalerInfoStructure) As Boolean _
@@ -221,8 +229,10 @@ Friend Class clsImporterMAPI
                 ' A failed sign-on is only logged, so the fetch still runs and logs its own error.
                 Initialize_MAPI()
                 Fetch_Messages()
+                Close()
                 If statusUpdater.InhaleCount > 0 Then statusUpdater.UpdateActivityLog("Resume Group Processed. [" & statusUpdater.InhaleCount & "] Items Total")
                 statusUpdater.ResetStatus()
+                Execute = True
             End If
         Catch
             statusUpdater.UpdateActivityLog("ERROR: Function Execute " & Err.Description)

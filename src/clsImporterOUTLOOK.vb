@@ -41,7 +41,7 @@ Friend Class clsImporterOUTLOOK
                 Exit Function
             End If
 
-            ' The status stays at importingOUTLOOK until ResetStatus below.
+            ' The status stays at importingOUTLOOK until ResetStatus below, or in the Catch.
             statusUpdater.CurrentStatus = modInhalerRun.clsStatusUpdater.InhstatusEnum.importingOUTLOOK
             localinhalerinfo.CurrentInhaleType = "EMAIL"
             OlApp = OutlookApplication
@@ -54,7 +54,7 @@ Friend Class clsImporterOUTLOOK
             Me.inhalerinfo = localinhalerinfo
             Me.oprocessor.inhalerinfo = localinhalerinfo
 
-            If ostr = "Default Folder (INBOX)" Then
+            If localinhalerinfo.InhaleFolderEmail = "Default Folder (INBOX)" Then
                 outlookfolder = objNamespace.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
             Else
                 ' The path always starts with "\", so s(0) is empty and s(1) is the top-level
@@ -68,8 +68,8 @@ Friend Class clsImporterOUTLOOK
                 End Try
 
 
-                ' If a segment cannot be found, outlookfolder stays at the last folder found. The
-                ' remaining segments are then looked up beneath that folder.
+                ' If a segment cannot be found, the lookup stops with no folder, so nothing is
+                ' imported from the folders above it.
                 For i = 2 To Ubound(s)
                     Try
                         outlookparent = outlookfolder
@@ -77,6 +77,8 @@ Friend Class clsImporterOUTLOOK
                         ReleaseObj(outlookparent)
                     Catch
                         statusUpdater.UpdateActivityLog("ERROR: Function Execute Could Not Open Folder " & s(i))
+                        ReleaseObj(outlookfolder)
+                        Exit For
                     End Try
                 Next
             End If
@@ -89,6 +91,7 @@ Friend Class clsImporterOUTLOOK
             statusUpdater.ResetStatus()
         Catch
             statusUpdater.UpdateActivityLog("ERROR: Function Execute " & Err.Description)
+            statusUpdater.ResetStatus()
         Finally
             ReleaseObj(outlookfolder)
             ReleaseObj(objNamespace)
@@ -230,11 +233,14 @@ continuedir:
             For u = outlookitems.Count To 1 Step -1
                 Dim currentoutlookitem = outlookitems(u)
 
-                ProcessMailItem(currentoutlookitem, foldername, inhresult)
-                If movefolders Then
-                    ProcessOutlookItemFlag(currentoutlookitem, inhresult)
-                Else
-                    ProcessOutlookItemMove(currentoutlookitem, outlookfolder, inhresult)
+                ' Only mail items are imported; a meeting request or delivery report stays where it is.
+                If TypeOf currentoutlookitem Is Outlook.MailItem Then
+                    ProcessMailItem(currentoutlookitem, foldername, inhresult)
+                    If movefolders Then
+                        ProcessOutlookItemFlag(currentoutlookitem, inhresult)
+                    Else
+                        ProcessOutlookItemMove(currentoutlookitem, outlookfolder, inhresult)
+                    End If
                 End If
                 ReleaseObj(currentoutlookitem)
                 ' One result object is reused for every message, so it is reset after each move or
@@ -381,6 +387,9 @@ continuedir:
                             KillFile(testname, False)
                             ProcessMailItem(emailmsg, foldername, inhresult, False)
                         Catch
+                            inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_BAD)
+                            statusUpdater.UpdateActivityLog("ERROR: Sub ProcessMailItem Could not open file: " & testname)
+                            Exit Sub
                         Finally
                             ReleaseObj(emailmsg)
                             ReleaseObj(myapp)

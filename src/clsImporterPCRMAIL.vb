@@ -2,7 +2,7 @@ Imports System.Xml
 
 ''' <summary>
 ''' Drains the configured mail folders one message per request. It stops when the service reports no
-''' messages or the request fails.
+''' messages, the request fails or the service hands back the message just left in place.
 ''' </summary>
 Class clsImporterPCRMAIL
     Implements intpcrinterfaces.PCRImport
@@ -33,6 +33,7 @@ Class clsImporterPCRMAIL
         oprocessor.inhalerinfo = localinhalerinfo
 
         Dim folderlist() As String = GetFolderCollection(localinhalerinfo.InhaleFolderEmail)
+        Dim lastmessageid As String = ""
 
         Do
             'GET PCRMAIL ITEM
@@ -43,6 +44,9 @@ Class clsImporterPCRMAIL
                 Exit Do
             Else
                 Dim messageid As String = ParseXML("MESSAGEID", resultstring, Nothing, "")
+                ' A message left in place (Inhaled_ERROR) comes back next; it waits for the next run.
+                If messageid = lastmessageid Then Exit Do
+                lastmessageid = messageid
                 Process_PCRmail_Item(resultstring, messageid)
             End If
             Loop_Throttle(THROTTLE_ENUM.THROTTLE_LOW, False)
@@ -54,6 +58,7 @@ Class clsImporterPCRMAIL
 
         ' Returns the status to idle, so the next Execute passes the check at the top.
         statusUpdater.ResetStatus()
+        Return True
 
     End Function
 
@@ -273,6 +278,8 @@ skip:
 
         Catch ex As Exception
             statusUpdater.UpdateActivityLog("ERROR: Could not process pcrmail item: " & messageid)
+            ' The message is then left where it is, so this email is not filed by the others' outcome.
+            inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_ERROR)
         End Try
 
 

@@ -145,7 +145,7 @@ Friend Class clsInhalerProcessor
             End Select
 
 
-            Dim tvalstr As String = PostXMLData(attachmentxml, inhalerinfo)
+            Dim tvalstr As String = If(Len(attachmentxml) > 0, PostXMLData(attachmentxml, inhalerinfo), "")
             Dim tval As Integer = Val(ParseXML("CODE", tvalstr))
             Dim isdupl As Boolean
             If ParseXML("DUPLICATE", tvalstr) = "YES" Then
@@ -182,6 +182,7 @@ Friend Class clsInhalerProcessor
             GC.WaitForPendingFinalizers()
         Catch
             statusUpdater.UpdateActivityLog("ERROR: Sub Document_Handler " & Err.Description)
+            inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_ERROR)
         Finally
             codeblob = Nothing
             convert = Nothing
@@ -265,13 +266,14 @@ Friend Class clsInhalerProcessor
             codeblob.Send("<E-mail></E-mail>", vbCrLf)
             codeblob.Send("</PersonalData>", vbCrLf)
             codeblob.Send("<CustomFields>", vbCrLf)
-            codeblob.Send("</Customfields>", vbCrLf)
+            codeblob.Send("</CustomFields>", vbCrLf)
             codeblob.Send("<Resume>", vbCrLf)
             codeblob.Send("<TextOrNonXMLResume>", vbCrLf)
-            codeblob.Send("<TextResume>" & UTF16ToUTF8(att.filetext, 65001) & "</TextResume>", vbCrLf)
-            codeblob.Send("<Covername>" & CoverLetterName & "</Covername>", vbCrLf)
-            codeblob.Send("<Coverletter>" & CoverLetterContents & "</Coverletter>", vbCrLf)
-            codeblob.Send("<RealFileName>" & att.filename & "</RealFileName>", vbCrLf)
+            ' The payload is one CDATA section, so a "]]>" in the text is split across two sections.
+            codeblob.Send("<TextResume>" & Replace(UTF16ToUTF8(att.filetext, 65001), "]]>", "]]]]><![CDATA[>") & "</TextResume>", vbCrLf)
+            codeblob.Send("<Covername>" & Replace(CoverLetterName, "]]>", "]]]]><![CDATA[>") & "</Covername>", vbCrLf)
+            codeblob.Send("<Coverletter>" & Replace(CoverLetterContents, "]]>", "]]]]><![CDATA[>") & "</Coverletter>", vbCrLf)
+            codeblob.Send("<RealFileName>" & Replace(att.filename, "]]>", "]]]]><![CDATA[>") & "</RealFileName>", vbCrLf)
 
             If (FileEncodingByExt(att.filename) = enumEncodingTyp.fileUTF) Then
                 codeblob.Send("<ResumeRaw>" & EncodeBase64(CompressString(UTF16ToUTF8_B(att.filecontents, 65001), False, 15)) & "</ResumeRaw>", vbCrLf)
@@ -282,7 +284,7 @@ Friend Class clsInhalerProcessor
             codeblob.Send("</Resume>", vbCrLf)
 
             If rulesblstoremailbody Then
-                codeblob.Send("<Body>" & UTF16ToUTF8(att.mailbody, 65001) & "</Body>", vbCrLf)
+                codeblob.Send("<Body>" & Replace(UTF16ToUTF8(att.mailbody, 65001), "]]>", "]]]]><![CDATA[>") & "</Body>", vbCrLf)
             Else
                 codeblob.Send("<Body></Body>", vbCrLf)
             End If

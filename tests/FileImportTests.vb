@@ -27,7 +27,7 @@ Public Class FileImportTests
 
     <Test>
     Public Sub FilesAreConvertedPostedAndFiledByOutcome()
-        File.WriteAllText(Path.Combine(folder, "a.txt"), ResumeText("jane@example.com"))
+        File.WriteAllText(Path.Combine(folder, "a.txt"), ResumeText("jane@example.com") & " Wrote checks such as a[b[0]]>1.")
         File.WriteAllText(Path.Combine(folder, "small.txt"), "too short")
         File.WriteAllBytes(Path.Combine(folder, "photo.jpg"), {1, 2, 3})
         RunPass()
@@ -39,7 +39,8 @@ Public Class FileImportTests
         Assert.That(File.Exists(Path.Combine(folder, "bad", "photo.jpg")))
         Dim held = server.Resumes()
         Assert.That(held.Length, [Is].EqualTo(2))
-        Assert.That(File.ReadAllText(Path.Combine(held(0), "original_a.txt")), [Is].EqualTo(ResumeText("jane@example.com")))
+        Assert.That(File.ReadAllText(Path.Combine(held(0), "original_a.txt")), [Is].EqualTo(ResumeText("jane@example.com") & " Wrote checks such as a[b[0]]>1."))
+        Assert.That(File.ReadAllText(Path.Combine(held(0), "resume.txt")), Does.Contain("such as a[b[0]]>1."))
         Assert.That(File.ReadAllText(Path.Combine(held(0), "fields.xml")), Does.Contain("<WrittenBy>recruiter</WrittenBy>"))
         Assert.That(ActivityText(), Does.Contain("Resume Size Too Small"))
     End Sub

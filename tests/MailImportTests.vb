@@ -48,6 +48,52 @@ Public Class MailImportTests
     End Sub
 
     <Test>
+    Public Sub ServerMailThatTheServerRefusesStaysForTheNextRun()
+        Dim mail As String = Path.Combine(server.Database, "mail", "Resumes")
+        WriteMessage(Path.Combine(mail, "1.eml"), "Application", "see attached", "cv.txt", ResumeText("pcr@example.com"))
+        Dim info = Connection(server)
+        info.InhaleTypeEmail = "PCR Mail"
+        info.InhaleFolderEmail = "Resumes -- (resumes)"
+        info.DatabasePassword = "expired"
+        Dim run As New Threading.Thread(Sub() Inhale_All(info)) With {.IsBackground = True}
+        run.Start()
+        Assert.That(run.Join(60000), "the run did not end")
+        Assert.That(File.Exists(Path.Combine(mail, "1.eml")))
+        Assert.That(ActivityText(), Does.Contain("invalid password"))
+    End Sub
+
+    <Test>
+    Public Sub OutlookFolderSettingNamesTheOneFolderThatIsRead()
+        Environment.SetEnvironmentVariable("INHALER_OUTLOOK_STORE", NewTempFolder())
+        Dim info = Connection(server)
+        info.InhaleTypeEmail = "Outlook"
+        info.InhaleFolderEmail = "Default Folder (INBOX)"
+        Inhale_All(info)
+        Assert.That(ActivityText(), Does.Contain("ERROR: Function Execute"))
+        Dim store As String = NewTempFolder()
+        Environment.SetEnvironmentVariable("INHALER_OUTLOOK_STORE", store)
+        Dim box As String = Path.Combine(store, "Mailbox")
+        WriteMessage(Path.Combine(box, "Inbox", "i1.eml"), "Inbox cv", "see attached", "cv.txt", ResumeText("inbox@example.com"))
+        WriteMessage(Path.Combine(box, "Jobs", "j1.eml"), "Jobs cv", "see attached", "cv.txt", ResumeText("jobs@example.com"))
+        WriteMessage(Path.Combine(box, "Resumes", "r1.eml"), "Resumes cv", "see attached", "cv.txt", ResumeText("r1@example.com"))
+        Dim report As New MimeKit.MultipartReport("delivery-status")
+        report.Add(New MimeKit.TextPart("plain") With {.Text = "Your message could not be delivered."})
+        Dim bounce As New MimeKit.MimeMessage With {.Subject = "Undelivered Mail Returned to Sender", .Body = report}
+        bounce.WriteTo(Path.Combine(box, "Resumes", "r9.eml"))
+        info.InhaleFolderEmail = "Default Folder (INBOX)"
+        Inhale_All(info)
+        Assert.That(MimeKit.MimeMessage.Load(Path.Combine(box, "Inbox", "i1.eml")).Headers("X-Flag-Request"), Does.StartWith("Inhaled Good"), ActivityText())
+        info.InhaleFolderEmail = "\Mailbox\Jobs\Nosuch"
+        Inhale_All(info)
+        Assert.That(File.Exists(Path.Combine(box, "Jobs", "j1.eml")))
+        info.InhaleFolderEmail = "\Mailbox\Resumes"
+        Inhale_All(info)
+        Assert.That(File.Exists(Path.Combine(box, "Resumes", "Imported", "r1.eml")), ActivityText())
+        Assert.That(File.Exists(Path.Combine(box, "Resumes", "r9.eml")))
+        Assert.That(server.Resumes().Length, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
     Public Sub OutlookMessagesAreMovedOrFlaggedByOutcome()
         Dim store As String = NewTempFolder()
         Environment.SetEnvironmentVariable("INHALER_OUTLOOK_STORE", store)
@@ -128,5 +174,9 @@ Public Class MailImportTests
         Assert.That(texts, Has.Some.Contains("m1@example.com").And.Some.Contains("m2@example.com").And.None.Contains("m3@example.com"))
         Inhale_All(info)
         Assert.That(server.Resumes().Length, [Is].EqualTo(2))
+        For id As Integer = 1 To 10
+            Dim session As New MSMAPI.MAPIMessages With {.SessionID = id}
+            Assert.Throws(Of InvalidOperationException)(Sub() session.Fetch(), "MAPI session " & id & " is still signed on")
+        Next
     End Sub
 End Class

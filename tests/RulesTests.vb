@@ -28,6 +28,30 @@ Public Class RulesTests
     End Sub
 
     <Test>
+    Public Sub DeletingTheLastFilterKeepsTheIgnoreList()
+        rulesignoreList = "confidential"
+        importfiltersxml = "<IMPORTFILTER0><Name>Java</Name><Maycontain>java</Maycontain></IMPORTFILTER0>"
+        Dim rules As New frmRules1
+        rules.Show()
+        GetType(frmRules1).GetMethod("Label3_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rules, {rules.Label3, EventArgs.Empty})
+        rules.lstFilters.SelectedIndex = 0
+        ' The person answers Yes when asked whether to delete the filter.
+        Dim answer As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        Dim yes = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                        If yes IsNot Nothing Then yes.PerformClick() : Exit Sub
+                                    Next
+                                End Sub
+        rules.cmdDeleteFilter.PerformClick()
+        answer.Dispose()
+        Assert.That(rules.lstFilters.Items.Count, [Is].EqualTo(0))
+        Assert.That(rules.txtIgnoreList.Text, [Is].EqualTo("confidential"))
+        rules.Close()
+        Assert.That(File.ReadAllText(Path.Combine(inhaleruserpath, "rules2.ini")), Does.Contain("<IGNORELIST>confidential</IGNORELIST>"))
+    End Sub
+
+    <Test>
     Public Sub MappingWindowAddsAnEntryAndItsRow()
         Dim rules As New frmRules1
         rules.Show()
@@ -126,7 +150,7 @@ Public Class RulesTests
         Assert.That(Match_Filter("knows C++ well"), [Is].EqualTo(0))
         Assert.That(Match_Filter("vbXnet"), [Is].EqualTo(-1))
         Assert.That(Match_Filter("java and spring"), [Is].EqualTo(1))
-        Assert.That(Match_Filter("spring only"), [Is].EqualTo(1))
+        Assert.That(Match_Filter("spring only"), [Is].EqualTo(-1))
         Assert.That(Match_Filter("java only"), [Is].EqualTo(-1))
     End Sub
 
