@@ -179,7 +179,7 @@ Friend Class clsRunEmlVerify
             Loop
             If CheckForCancel() Then GoTo done
 
-            'Compile verify email list: the addresses of this group, at most one per slot
+            'Compile verify email list: one item for each address of this group
             For i = 0 To Math.Min(x.Count, 1000) - 1
                 PopulateHash(displaystatus.verifyid(i))
                 pcrhtm.Send("<item" & i + 1 & ">" &
