@@ -356,7 +356,7 @@ Module ModInhalerGlobals
         Dim e As String
         Dim match As Boolean = False
         Dim filterarraymatch As Integer = -1
-        Dim massconsult As Boolean = False
+        Dim allterms As Boolean = False
 
         Try
 
@@ -365,14 +365,14 @@ Module ModInhalerGlobals
                 e = importFilters(i).MayContain
                 If (Len(e) > 0 And Len(filtersearch) > 0) Then
                     If (InStr(1, e, ";", CompareMethod.Text) > 0) Then
-                        massconsult = True
+                        allterms = True
                     Else
-                        massconsult = False
+                        allterms = False
                     End If
 
                     ' With ';' separators every non-blank term must match (AND); the first term
                     ' that does not rejects this filter.
-                    If (massconsult) Then
+                    If (allterms) Then
                         xx = Split(e, ";")
                         For ss = LBound(xx) To UBound(xx)
                             If (Len(Trim(xx(ss))) > 0) Then
