@@ -340,12 +340,12 @@ use_default:
     ''' <summary>
     ''' Trims only space, tab, CR and LF at both ends, and returns "" on error.
     ''' </summary>
-    Public Function TrimWhitespace(ByVal str_Renamed As String) As String
+    Public Function TrimWhitespace(ByVal text As String) As String
         Try
             Do While True
-                Select Case Left$(str_Renamed, 1)
+                Select Case Left$(text, 1)
                     Case " ", vbTab, vbCr, vbLf
-                        str_Renamed = Mid$(str_Renamed, 2)
+                        text = Mid$(text, 2)
                     Case Else
                         Exit Do
                 End Select
@@ -353,16 +353,16 @@ use_default:
             Loop
 
             Do While True
-                Select Case Right$(str_Renamed, 1)
+                Select Case Right$(text, 1)
                     Case " ", vbTab, vbCr, vbLf
-                        str_Renamed = Left$(str_Renamed, Len(str_Renamed) - 1)
+                        text = Left$(text, Len(text) - 1)
                     Case Else
                         Exit Do
                 End Select
                 Loop_Throttle(THROTTLE_ENUM.THROTTLE_LOWEST)
             Loop
 
-            TrimWhitespace = str_Renamed
+            TrimWhitespace = text
         Catch
             TrimWhitespace = ""
         End Try
@@ -374,7 +374,7 @@ use_default:
     ''' Ex. _____" for display, or "(212) 555-1234" otherwise.
     ''' </summary>
     Public Function formatPhone(ByVal pstr As String, Optional ByRef forDisplay As Boolean = True, Optional ByRef forcenanp As Boolean = False) As String
-        Dim rstr As String, cstr_Renamed As String, tchr As String, sc1 As String, sc2 As String, sc4 As String
+        Dim rstr As String, sc3 As String, tchr As String, sc1 As String, sc2 As String, sc4 As String
         Dim counter As Integer
         On Error Resume Next
         rstr = ""
@@ -402,14 +402,14 @@ use_default:
             sc1 = "___"
             ' For Seven Digits Only  !! Forces User to Examine and Correct the First 3 Area Code Digits 
             sc2 = Mid(rstr, 1, 3) & "___"
-            cstr_Renamed = Mid(rstr, 4, 4) & "____"
+            sc3 = Mid(rstr, 4, 4) & "____"
             sc4 = "_____"
         Else
             ' Digits 11 onward are the extension. Up to 5 are padded with "_" to 5 places. More
             ' than 5 are shown, up to 10, with no padding.
             sc1 = Mid(rstr, 1, 3) & "___"
             sc2 = Mid(rstr, 4, 3) & "___"
-            cstr_Renamed = Mid(rstr, 7, 4) & "____"
+            sc3 = Mid(rstr, 7, 4) & "____"
             sc4 = Mid(rstr, 11, 5) & "_____"
             '+++ Validation Update: Display all 10 or more digits if extensions or International
             If Len(Mid(rstr, 11, 10)) > 5 Then
@@ -420,7 +420,7 @@ use_default:
         End If
         sc1 = Left(sc1, 3)
         sc2 = Left(sc2, 3)
-        cstr_Renamed = Left(cstr_Renamed, 4)
+        sc3 = Left(sc3, 4)
         Dim tempc As String
         tempc = "  Ex. " & sc4
         If Not forDisplay Then
@@ -428,7 +428,7 @@ use_default:
                 tempc = ""
             End If
         End If
-        formatPhone = "(" & sc1 & ") " & sc2 & "-" & cstr_Renamed & tempc
+        formatPhone = "(" & sc1 & ") " & sc2 & "-" & sc3 & tempc
         If Not forDisplay Then
             ' The search starts at 6 so the "___" area-code placeholder survives. Everything from
             ' the first later "_" is cut, so 8 digits "21255512" give "(212) 555-12" and a 4-digit
@@ -1123,13 +1123,13 @@ errjump:
     ''' missing, or on error.
     ''' </summary>
     Public Function CopyFileToFolder(ByVal filename As String, ByVal foldername As String) As Boolean
-        Dim Foldername_with_backslash As String = foldername & "\" & System.IO.Path.GetFileName(filename)
+        Dim targetfile As String = foldername & "\" & System.IO.Path.GetFileName(filename)
         Try
             If My.Computer.FileSystem.FileExists(filename) Then
-                If My.Computer.FileSystem.FileExists(Foldername_with_backslash) Then
+                If My.Computer.FileSystem.FileExists(targetfile) Then
                     Exit Function
                 Else
-                    FileCopy(filename, Foldername_with_backslash)
+                    FileCopy(filename, targetfile)
                     CopyFileToFolder = True
                 End If
             Else
