@@ -17,14 +17,14 @@ Friend Class clsPCRTXT32
         PDF_FORMAT = 10
     End Enum
     ''' <summary>
-    ''' One candidate word. beg is the document position of its first character, and end_Renamed the
+    ''' One candidate word. beg is the document position of its first character, and endpos the
     ''' position before which the end tag goes. begtag and endtag are filled only when a phrase
     ''' matches.
     ''' </summary>
     Private Structure wordlist
         Dim word As String
         Dim beg As Integer
-        Dim end_Renamed As Integer
+        Dim endpos As Integer
         Dim begtag As String
         Dim endtag As String
     End Structure
@@ -176,9 +176,9 @@ L1:
         'Return text conversion
         Dim file As String
         Dim converting_path As String
-        Dim betaversion As String
+        Dim newFilename As String
         Dim tmpResume_pdfname As String
-        Dim tmpResume_pdfpath As String
+        Dim tmpResume_txtname As String
 
 
         On Error Resume Next
@@ -187,19 +187,19 @@ L1:
         Setup_Temp_Folder(converting_path)
         ' Guid.ToString() gives the 36-character form without braces. With the dashes removed,
         ' each call gets its own 32-hex-digit name, so parallel conversions do not share files.
-        betaversion = GUIDGen(True)
-        betaversion = Replace(betaversion, "-", "")
-        betaversion = Replace(betaversion, "[", "")
-        betaversion = Replace(betaversion, "]", "")
-        tmpResume_pdfname = converting_path & "\" & betaversion & ".pdf"
-        tmpResume_pdfpath = converting_path & "\" & betaversion & ".txt"
+        newFilename = GUIDGen(True)
+        newFilename = Replace(newFilename, "-", "")
+        newFilename = Replace(newFilename, "[", "")
+        newFilename = Replace(newFilename, "]", "")
+        tmpResume_pdfname = converting_path & "\" & newFilename & ".pdf"
+        tmpResume_txtname = converting_path & "\" & newFilename & ".txt"
         Save_File_b(tmpResume_pdfname, StringToBytes(doctext))
         ' -q suppresses messages, -nopgbrk leaves out page-break characters and -layout keeps the
         ' physical column layout. The last argument is the limit passed to Exec_And_Wait.
-        Exec_And_Wait(ApplicationPath & "\pdftotext.exe", "-q -nopgbrk -layout """ & tmpResume_pdfname & """ """ & tmpResume_pdfpath & """", 10000)
-        PDFToText = My.Computer.FileSystem.ReadAllText(tmpResume_pdfpath)
+        Exec_And_Wait(ApplicationPath & "\pdftotext.exe", "-q -nopgbrk -layout """ & tmpResume_pdfname & """ """ & tmpResume_txtname & """", 10000)
+        PDFToText = My.Computer.FileSystem.ReadAllText(tmpResume_txtname)
         KillFile(tmpResume_pdfname, False)
-        KillFile(tmpResume_pdfpath, False)
+        KillFile(tmpResume_txtname, False)
     End Function
     ''' <summary>
     ''' Converts Word data (DOC or DOCX, held as a byte string) to RTF. Input starting with PK, the
@@ -555,7 +555,7 @@ L0:
         ' first leaves position 100 valid.
         For i = Ubound(wordlist) To 0 Step -1
             If wordlist(i).endtag <> "" Then _
-                InsertTag(doc, wordlist(i).endtag, wordlist(i).end_Renamed, "END")
+                InsertTag(doc, wordlist(i).endtag, wordlist(i).endpos, "END")
             If wordlist(i).begtag <> "" Then _
                 InsertTag(doc, wordlist(i).begtag, wordlist(i).beg, "BEG")
         Next
@@ -594,7 +594,7 @@ L0:
     ''' Records the word that starts at Data's first character; offset is that character's position
     ''' in the document. Reading stops at the first break character, backslash included, so a word
     ''' never runs into a control word. Example: Data "Hello world" at offset 100 gives word
-    ''' "Hello", beg 100 and end_Renamed 105 (the space, before which the end tag goes). If newpos
+    ''' "Hello", beg 100 and endpos 105 (the space, before which the end tag goes). If newpos
     ''' is still 0, it becomes 104.
     ''' </summary>
     Private Function Prep_Word_Rtf(ByVal Data As String, ByVal offset As Integer, ByRef highlightlist() As wordlist, ByRef newpos As Integer) As String
@@ -630,7 +630,7 @@ L0:
             ReDim Preserve highlightlist(z)
             highlightlist(z).word = word
             highlightlist(z).beg = offset
-            highlightlist(z).end_Renamed = offset + lastpos - 1
+            highlightlist(z).endpos = offset + lastpos - 1
             If newpos = 0 Then newpos = offset + lastpos - 2
         End If
         Return (word)
@@ -641,17 +641,17 @@ L0:
     ''' are word characters. + and # are word characters, so "c++" and "c#" stay whole. ignore and
     ''' ignore2 name two more characters to treat as word characters. An empty string gives False.
     ''' </summary>
-    Private Function breakchar(ByRef char_Renamed As String, Optional ByRef ignore As String = "", Optional ByRef ignore2 As String = "") As Boolean
-        If char_Renamed = "" Then Exit Function
-        If Asc(char_Renamed) < 48 Then breakchar = True
-        If Asc(char_Renamed) > 90 And Asc(char_Renamed) < 97 Then breakchar = True
-        If Asc(char_Renamed) > 57 And Asc(char_Renamed) < 65 Then breakchar = True
-        If Asc(char_Renamed) > 122 And Asc(char_Renamed) < 192 Then breakchar = True
-        If char_Renamed = "+" Then breakchar = False
-        If char_Renamed = "#" Then breakchar = False
-        If char_Renamed = " " Then breakchar = True
-        If char_Renamed = ignore Then breakchar = False
-        If char_Renamed = ignore2 Then breakchar = False
+    Private Function breakchar(ByRef character As String, Optional ByRef ignore As String = "", Optional ByRef ignore2 As String = "") As Boolean
+        If character = "" Then Exit Function
+        If Asc(character) < 48 Then breakchar = True
+        If Asc(character) > 90 And Asc(character) < 97 Then breakchar = True
+        If Asc(character) > 57 And Asc(character) < 65 Then breakchar = True
+        If Asc(character) > 122 And Asc(character) < 192 Then breakchar = True
+        If character = "+" Then breakchar = False
+        If character = "#" Then breakchar = False
+        If character = " " Then breakchar = True
+        If character = ignore Then breakchar = False
+        If character = ignore2 Then breakchar = False
     End Function
     ''' <summary>
     ''' Compares the space-separated words of phrase, ignoring case, with consecutive entries of
@@ -698,20 +698,20 @@ L0:
     ''' same way. doc is changed in place, and the return value is not the document.
     ''' </summary>
     Private Function InsertTag(ByRef doc As String, ByRef tag As String, ByRef pos As Integer, ByRef typ As String) As String
-        Dim neword As String
+        Dim pre As String
         Dim post As String
 
         On Error GoTo L0
-        neword = "" : post = "" : InsertTag = ""
+        pre = "" : post = "" : InsertTag = ""
         If typ = "BEG" Then
-            neword = Left(doc, pos - 1)
+            pre = Left(doc, pos - 1)
             post = Mid(doc, pos)
         End If
         If typ = "END" Then
-            neword = Left(doc, pos - 1)
+            pre = Left(doc, pos - 1)
             post = Mid(doc, pos)
         End If
-        doc = neword & tag + post
+        doc = pre & tag + post
         Exit Function
 L0:
         Return (doc)
@@ -837,7 +837,7 @@ L0:
         Next
         For i = Ubound(wordlist) To 0 Step -1
             If wordlist(i).endtag <> "" Then _
-                InsertTag(doc, wordlist(i).endtag, wordlist(i).end_Renamed, "END")
+                InsertTag(doc, wordlist(i).endtag, wordlist(i).endpos, "END")
             If wordlist(i).begtag <> "" Then _
                 InsertTag(doc, wordlist(i).begtag, wordlist(i).beg, "BEG")
         Next
@@ -879,7 +879,7 @@ L0:
             ReDim Preserve highlightlist(z)
             highlightlist(z).word = word
             highlightlist(z).beg = offset
-            highlightlist(z).end_Renamed = offset + lastpos - 1
+            highlightlist(z).endpos = offset + lastpos - 1
             newpos = offset + lastpos - 2
         End If
         Return (word)
@@ -1453,7 +1453,7 @@ skip_save_tag:
         Dim i As Integer
         Dim spaces As UInteger = 0
         Dim OpenHTML As Integer = False
-        Dim InsideScriptOremil As Integer = 0
+        Dim InsideHiddenElement As Integer = 0
 
         Static replacements As REPLACEIT() = Nothing
         Dim htmlsb As Text.StringBuilder = New System.Text.StringBuilder
@@ -1499,51 +1499,51 @@ skip_save_tag:
                     ' A < followed by a space is not taken as a tag start, so "a < b" keeps its
                     ' text. OpenHTML counts open tags and is reset to 0 by a > that is not
                     ' preceded by a space.
-                    If InsideScriptOremil < 1 AndAlso Not (Mid(src, i + 2, 1) = " ") Then OpenHTML += 1
+                    If InsideHiddenElement < 1 AndAlso Not (Mid(src, i + 2, 1) = " ") Then OpenHTML += 1
 
-                    ' InsideScriptOremil counts nested elements that are not displayed: title,
+                    ' InsideHiddenElement counts nested elements that are not displayed: title,
                     ' xml, script, noscript, noframes, comment, iframe, style, applet and object.
                     ' While it is above 0, all text is skipped.
                     If String.Compare(src, i + 1, "TITLE", 0, 5, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/TITLE", 0, 6, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "XML", 0, 3, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/XML", 0, 4, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "SCRIPT", 0, 6, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/SCRIPT", 0, 7, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "NOSCRIPT", 0, 8, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/NOSCRIPT", 0, 9, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "NOFRAMES", 0, 8, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/NOFRAMES", 0, 9, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "COMMENT", 0, 7, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/COMMENT", 0, 8, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "IFRAME", 0, 6, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/IFRAME", 0, 7, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "STYLE", 0, 5, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/STYLE", 0, 6, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "APPLET", 0, 6, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/APPLET", 0, 7, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
                     ElseIf String.Compare(src, i + 1, "OBJECT", 0, 6, True) = 0 Then
-                        InsideScriptOremil += 1
+                        InsideHiddenElement += 1
                     ElseIf String.Compare(src, i + 1, "/OBJECT", 0, 7, True) = 0 Then
-                        InsideScriptOremil -= 1
+                        InsideHiddenElement -= 1
 
                         '' tables
                     ElseIf String.Compare(src, i + 1, "/TD", 0, 3, True) = 0 Then
@@ -1602,7 +1602,7 @@ skip_save_tag:
                         htmlsb.Append(vbCrLf)
                     End If
                 Else
-                    If InsideScriptOremil > 0 Then
+                    If InsideHiddenElement > 0 Then
                         Continue For
                     End If
 
@@ -1614,7 +1614,7 @@ skip_save_tag:
                     Else
                         ' Entities are replaced only outside tags. An entity missing from the
                         ' table is copied as written, & included.
-                        If (src.Chars(i) = "&" AndAlso OpenHTML = 0 AndAlso InsideScriptOremil = 0) Then
+                        If (src.Chars(i) = "&" AndAlso OpenHTML = 0 AndAlso InsideHiddenElement = 0) Then
                             Dim j As Integer
 
                             For j = 0 To HTML_REPLACEMENTS - 1
@@ -1633,7 +1633,7 @@ skip_save_tag:
                                 Continue For
                             End If
                         End If
-                        If OpenHTML < 1 AndAlso InsideScriptOremil < 1 Then
+                        If OpenHTML < 1 AndAlso InsideHiddenElement < 1 Then
                             If (CStr(src.Chars(i)) <> vbCr AndAlso CStr(src.Chars(i)) <> vbLf) Then
                                 htmlsb.Append(src.Chars(i))
                             Else
