@@ -1,16 +1,16 @@
 Friend Class clsRunEmlVerify
     Implements intpcrinterfaces.PCRImport
-    Private Const number_of_threads As Integer = 10 * 100
+    Private Const group_size As Integer = 10 * 100
     Friend Class clsEmlProcessInfo
-        Public verifydata(number_of_threads) As Object
-        Public verifyid(number_of_threads) As String
-        Public verifyresult(number_of_threads) As String
+        Public verifydata(group_size) As Object
+        Public verifyid(group_size) As String
+        Public verifyresult(group_size) As String
         Enum enumthreadstate
             ts_stopped
             ts_running
         End Enum
         Public threadstatus(99) As enumthreadstate
-        Public threadrandom(99) As String
+        Public threadprogress(99) As String
         Public inprocess(99) As String
         Public threads(99) As System.Threading.Thread
         Public VerifyEmailAddress(0) As String
@@ -34,7 +34,7 @@ Friend Class clsRunEmlVerify
         Loop
         For i = 0 To 99
             displaystatus.inprocess(i) = "DONE"
-            displaystatus.threadrandom(i) = "FINISHED"
+            displaystatus.threadprogress(i) = "FINISHED"
         Next
         displaystatus.VerifyStatus(0) = ""
         displaystatus.StatusUpdate(0) = "Finished"
@@ -48,7 +48,6 @@ Friend Class clsRunEmlVerify
         Dim i As Integer
         Dim x As New System.Collections.ArrayList
 
-        Dim verifydata() As Object
         Dim currentemail As String
         Dim pcrhtm As New codebloc
         Dim additionalparameters As String
@@ -60,10 +59,10 @@ Friend Class clsRunEmlVerify
 
         'Initialize work array
         displaystatus.threadstatus = New clsRunEmlVerify.clsEmlProcessInfo.enumthreadstate(99) {}
-        displaystatus.verifydata = New Object(number_of_threads) {}
-        displaystatus.threadrandom = New String(99) {}
-        displaystatus.verifyid = New String(number_of_threads) {}
-        displaystatus.verifyresult = New String(number_of_threads) {}
+        displaystatus.verifydata = New Object(group_size) {}
+        displaystatus.threadprogress = New String(99) {}
+        displaystatus.verifyid = New String(group_size) {}
+        displaystatus.verifyresult = New String(group_size) {}
         displaystatus.inprocess = New String(99) {}
         displaystatus.threads = New System.Threading.Thread(99) {}
 
@@ -156,11 +155,10 @@ Friend Class clsRunEmlVerify
 
             displaystatus.StatusUpdate(0) = "Processing List of " & x.Count
 
-            verifydata = x.ToArray
-            displaystatus.verifydata = verifydata
-            ReDim Preserve displaystatus.verifydata(number_of_threads)
+            displaystatus.verifydata = x.ToArray
+            ReDim Preserve displaystatus.verifydata(group_size)
 
-            For i = 0 To 10 * 100 Step 10
+            For i = 0 To group_size Step 10
                 If i <= 10 * 99 Then
                     Dim t As New System.Threading.Thread(AddressOf Run_Verify)
                     t.IsBackground = True
@@ -180,7 +178,7 @@ Friend Class clsRunEmlVerify
             If CheckForCancel() Then GoTo done
 
             'Compile verify email list: one item for each address of this group
-            For i = 0 To Math.Min(x.Count, 1000) - 1
+            For i = 0 To Math.Min(x.Count, group_size) - 1
                 PopulateHash(displaystatus.verifyid(i))
                 pcrhtm.Send("<item" & i + 1 & ">" &
                             "<id>" & displaystatus.verifyid(i) & "</id>" &
@@ -248,7 +246,7 @@ done:
                     Dim verifyout As String = ""
 
                     verifyout = verify.Check_Email(targetem, startupparams.VerifyEmailAddress(0), startupparams.VerifyDomainName(0), False)
-                    startupparams.threadrandom(i) = startupparams.threadrandom(i) & "." & threadcount & AbbrStatus(verifyout)
+                    startupparams.threadprogress(i) = startupparams.threadprogress(i) & "." & threadcount & AbbrStatus(verifyout)
 
                     startupparams.verifyresult(threadno) = verifyout
 

@@ -29,17 +29,16 @@ Friend Class frmEmlVerify
     End Sub
     Private Sub frmEmlVerify_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim xmlstring As String
-        Dim newthread As System.Threading.Thread
 
         ' Only built when none exists, so status from a run that is still going stays visible when
         ' the form is reopened.
         If displaystatus Is Nothing Then
             displaystatus = New clsRunEmlVerify.clsEmlProcessInfo
             ' There are 100 thread slots, 0 to 99, matching the loops in btnStop_Click and
-            ' Thread_Monitor2.
+            ' Thread_Monitor.
             For xj = 0 To 99
                 displaystatus.inprocess(xj) = "DONE"
-                displaystatus.threadrandom(xj) = "WAITING"
+                displaystatus.threadprogress(xj) = "WAITING"
             Next
         End If
 
@@ -57,10 +56,9 @@ Friend Class frmEmlVerify
         ' The default recheck cutoff is one year before now.
         dtRecheck.Value = DateAdd(DateInterval.Year, -1, Now)
 
-        newthread = New System.Threading.Thread(AddressOf Thread_Monitor2)
-        newthread.IsBackground = True
-        monitorthread = newthread
-        newthread.Start()
+        monitorthread = New System.Threading.Thread(AddressOf Thread_Monitor)
+        monitorthread.IsBackground = True
+        monitorthread.Start()
 
     End Sub
 
@@ -119,8 +117,8 @@ Friend Class frmEmlVerify
                    btnStart.Enabled = False
                End Sub)
 
-        Dim runxx As New clsRunEmlVerify
-        runxx.Execute(config)
+        Dim verifyrun As New clsRunEmlVerify
+        verifyrun.Execute(config)
         Invoke(Sub()
                    btnStop.Enabled = False
                    btnStart.Enabled = True
@@ -130,10 +128,9 @@ Friend Class frmEmlVerify
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim emling As New clsEmlVerify
-        Dim x As String
+        Dim verify As New clsEmlVerify
 
-        x = MsgBox(emling.CheckSMTPconnection("tester@mailcheck.test")).ToString()
+        MsgBox(verify.CheckSMTPconnection("tester@mailcheck.test"))
 
     End Sub
 
@@ -149,7 +146,7 @@ Friend Class frmEmlVerify
         For i = 0 To 99
             Try
                 displaystatus.threads(i).Abort()
-                displaystatus.inprocess(i) = "DONE" 'dispstatus not necessary but migt help in the ThreadMonitor
+                displaystatus.inprocess(i) = "DONE" 'dispstatus not necessary but migt help in the Thread_Monitor
             Catch ex As Exception
 
             End Try
@@ -166,7 +163,7 @@ Friend Class frmEmlVerify
     ''' Redraws only the rows whose text or DONE state changed, using oldproc and oldsup to hold the
     ''' last shown values. It exits when displaystatus is Nothing or the thread is aborted.
     ''' </summary>
-    Public Sub Thread_Monitor2()
+    Public Sub Thread_Monitor()
 
         Static oldproc(99) As String
         Static oldsup As String
@@ -189,7 +186,7 @@ Friend Class frmEmlVerify
                            End If
 
                            For i = 0 To 99
-                               statusmsg = "THREAD " & Format(i, "00") & ": " & displaystatus.threadrandom(i)
+                               statusmsg = "THREAD " & Format(i, "00") & ": " & displaystatus.threadprogress(i)
                                inprocess = displaystatus.inprocess(i)
 
                                ' The first pass adds the rows in index order, so row i is thread slot i.
