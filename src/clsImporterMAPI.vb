@@ -94,7 +94,7 @@ Friend Class clsImporterMAPI
         Dim c As Integer = 0
         Dim strFullText As String = ""
         Dim strFilePath As String = ""
-        Dim lngFileSize As Integer = 0
+        Dim lngAttachmentCount As Integer = 0
         Dim strEmailBodyFilename As String = ""
         Dim strEmailBody As String = ""
 
@@ -108,9 +108,9 @@ Friend Class clsImporterMAPI
                 MAPImessages1.AttachmentIndex = i - 1
 
                 strFilePath = MAPImessages1.AttachmentPathName
-                ' lngFileSize holds the attachment count here. A file is therefore taken as a
-                ' cover letter only when the message has at least two attachments.
-                lngFileSize = MAPImessages1.AttachmentCount
+                ' A file is taken as a cover letter only when the message has at least two
+                ' attachments.
+                lngAttachmentCount = MAPImessages1.AttachmentCount
                 strSubject = MAPImessages1.MsgSubject
 
                 Select Case UCase(Right$(strFilePath, 4))
@@ -125,7 +125,7 @@ Friend Class clsImporterMAPI
                             InStr(1, strFilePath, "-cover", CompareMethod.Text) > 0 Or
                             InStr(1, strFilePath, "cover-", CompareMethod.Text) > 0 Or
                             InStr(1, strFilePath, "letter", CompareMethod.Text) > 0) And
-                            lngFileSize > 1 Then
+                            lngAttachmentCount > 1 Then
                             CoverLetter = True
                         Else
                             CoverLetter = False

@@ -40,9 +40,9 @@ Class clsInhalerAttachments
 
 
         ''' <summary>
-        ''' This holds the last used index, not the count. -1 means empty, so Count returns 0.
+        ''' -1 means empty, so Count returns 0.
         ''' </summary>
-        Private attachcount As Integer = -1
+        Private lastindex As Integer = -1
         Dim m_attach() As Attachment
         Dim m_mailbody As String
         Dim m_mailsubject As String
@@ -107,21 +107,21 @@ Class clsInhalerAttachments
         Public Function AddItem(filename As String, filecontents As String, filetype As enumAttachmentType) As Attachment
             Dim newitem As New Attachment
 
-            attachcount = attachcount + 1
+            lastindex = lastindex + 1
             newitem.filename = filename
             newitem.filecontents = filecontents
             newitem.attachtype = filetype
             ' Each item copies DateSent as it stands when added. Setting DateSent later does not
             ' change earlier items.
             newitem.datesent = m_datesent
-            ' The array grows by exactly one slot per add, keeping index equal to attachcount.
-            ReDim Preserve m_attach(attachcount)
-            m_attach(attachcount) = newitem
+            ' The array grows by exactly one slot per add, keeping index equal to lastindex.
+            ReDim Preserve m_attach(lastindex)
+            m_attach(lastindex) = newitem
             Return newitem
         End Function
 
         Function Count() As Integer
-            Return attachcount + 1
+            Return lastindex + 1
         End Function
     End Class
 
