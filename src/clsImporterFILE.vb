@@ -234,11 +234,11 @@ Friend Class clsImporterFILE
                     ' Saved Outlook messages are opened through Outlook and handled by the Outlook
                     ' importer, the same way as mailbox items.
                     Dim oOutlookApp As Outlook.Application = OutlookApplication
-                    Dim objNewNewMail As Outlook.MailItem = oOutlookApp.CreateItemFromTemplate(strfilepath)
+                    Dim objMailItem As Outlook.MailItem = oOutlookApp.CreateItemFromTemplate(strfilepath)
                     Dim oImporterOUTLOOK As New clsImporterOUTLOOK
                     oImporterOUTLOOK.inhalerinfo = Me.inhalerinfo
-                    oImporterOUTLOOK.ProcessMailItem(objNewNewMail, filename.Directory.Name, inhresult, False)
-                    ReleaseObj(objNewNewMail)
+                    oImporterOUTLOOK.ProcessMailItem(objMailItem, filename.Directory.Name, inhresult, False)
+                    ReleaseObj(objMailItem)
                     ReleaseObj(oOutlookApp)
 
                 Case Else
@@ -269,31 +269,30 @@ Friend Class clsImporterFILE
     ''' when the file is gone or the result is UNKNOWN or ERROR.
     ''' </summary>
     Public Function MoveInhaledFile(ByVal oldpath As FileInfo, ByVal fileoperation As modInhalerRun.INHALE_RESULTS) As Boolean
-        Dim strpath As String = "", i As Integer = 0, strFilenameNoExt As String = "", strFolderName As String = ""
+        Dim strpath As String = "", i As Integer = 0, strSourceFolder As String = "", strFolderName As String = ""
         Dim strCurrentName As String = ""
         Try
             If File.Exists(oldpath.FullName) And Not (fileoperation = modInhalerRun.INHALE_RESULTS.Inhaled_UNKNOWN Or fileoperation = modInhalerRun.INHALE_RESULTS.Inhaled_ERROR) Then
                 strCurrentName = oldpath.FullName
-                ' This holds the source file's directory, so the target subfolders are created
-                ' beside the file.
-                strFilenameNoExt = Path.GetDirectoryName(oldpath.FullName)
+                ' The target subfolders are created beside the file.
+                strSourceFolder = Path.GetDirectoryName(oldpath.FullName)
 
                 Select Case fileoperation
                     Case modInhalerRun.INHALE_RESULTS.Inhaled_GOOD
-                        strFolderName = strFilenameNoExt & "\imported"
+                        strFolderName = strSourceFolder & "\imported"
                         If Not Directory.Exists(strFolderName) Then
                             Directory.CreateDirectory(strFolderName)
 
                         End If
                     Case modInhalerRun.INHALE_RESULTS.Inhaled_UNKNOWN, modInhalerRun.INHALE_RESULTS.Inhaled_BAD
-                        strFolderName = strFilenameNoExt & "\bad"
+                        strFolderName = strSourceFolder & "\bad"
                         If Not Directory.Exists(strFolderName) Then
                             Directory.CreateDirectory(strFolderName)
 
                         End If
 
                     Case modInhalerRun.INHALE_RESULTS.Inhaled_DUPL
-                        strFolderName = strFilenameNoExt & "\dupl"
+                        strFolderName = strSourceFolder & "\dupl"
                         If Not Directory.Exists(strFolderName) Then
                             Directory.CreateDirectory(strFolderName)
                         End If

@@ -142,8 +142,7 @@ Friend Class clsImporterOUTLOOK
     ''' </summary>
     Private Sub Recurse_Dropdown(ByVal outlookfolder As Outlook.Folder, Optional ByVal issubfolder As Boolean = False)
 
-        Dim somestr As String = ""
-        Dim v As String = ""
+        Dim subfoldername As String = ""
         Dim u As Integer
         Dim recursefolder As Outlook.Folder = Nothing
         Dim outlookfolders As Outlook.Folders
@@ -165,10 +164,9 @@ Friend Class clsImporterOUTLOOK
                 For u = 1 To outlookfolders.Count
                     Try
                         recursefolder = outlookfolders.Item(u)
-                        somestr = Trim(recursefolder.Name)
-                        v = Trim(recursefolder.Name)
+                        subfoldername = Trim(recursefolder.Name)
                     Catch
-                        statusUpdater.UpdateActivityLog("ERROR: Could Not Open Folder " & somestr)
+                        statusUpdater.UpdateActivityLog("ERROR: Could Not Open Folder " & subfoldername)
                     End Try
 
                     If outlookfolders.Count > 0 Then
@@ -199,22 +197,21 @@ continuedir:
         Dim outlookitems As Outlook.Items = Nothing
         Dim foldername As String
         Dim inhresult As modInhalerRun.clsInhaleResult = New modInhalerRun.clsInhaleResult
-        Dim showingfolderitems As Boolean
-        Dim movefolders As Boolean
+        Dim isinbox As Boolean
+        Dim flagitems As Boolean
 
         Try
             foldername = cnullempty(outlookfolder.Name)
-            ' Only a folder named Inbox is flagged in place. Here movefolders True means flag, and
-            ' rulesmoveInbox switches the Inbox back to moving. Every other folder always has its
-            ' items moved.
+            ' Only a folder named Inbox is flagged in place, and rulesmoveInbox switches the Inbox
+            ' back to moving. Every other folder always has its items moved.
             If LCase(foldername) = "inbox" Then
-                showingfolderitems = True
-                movefolders = True
-                If rulesmoveInbox Then movefolders = False
+                isinbox = True
+                flagitems = True
+                If rulesmoveInbox Then flagitems = False
             End If
 
             Dim folderitems As Outlook.Items = outlookfolder.Items
-            If showingfolderitems Then
+            If isinbox Then
                 ' Outlook's FlagStatus 1 is complete and 2 is marked. Inbox items already flagged
                 ' on an earlier run are skipped here, since ProcessOutlookItemFlag marks handled
                 ' items complete.
@@ -236,7 +233,7 @@ continuedir:
                 ' Only mail items are imported; a meeting request or delivery report stays where it is.
                 If TypeOf currentoutlookitem Is Outlook.MailItem Then
                     ProcessMailItem(currentoutlookitem, foldername, inhresult)
-                    If movefolders Then
+                    If flagitems Then
                         ProcessOutlookItemFlag(currentoutlookitem, inhresult)
                     Else
                         ProcessOutlookItemMove(currentoutlookitem, outlookfolder, inhresult)
@@ -275,7 +272,7 @@ continuedir:
         Dim outlookattachments As Outlook.Attachments = Nothing
         Dim outlookattachment As Outlook.Attachment
         Dim filename As String
-        Dim testname As String
+        Dim tempfilename As String
         Dim subject As String = ""
         Dim emailmsg As Outlook.MailItem
         Dim myapp As Outlook.Application
@@ -332,24 +329,24 @@ continuedir:
 
                         Try
                             filename = cnullempty(outlookattachment.FileName)
-                            testname = SafePath(filename)
-                            testname = GetTempDir() & "\inhaler\" & testname
+                            tempfilename = SafePath(filename)
+                            tempfilename = GetTempDir() & "\inhaler\" & tempfilename
 
                             Try
-                                outlookattachment.SaveAsFile(testname)
+                                outlookattachment.SaveAsFile(tempfilename)
                                 ' The extension decides whether the file is read as text or as raw
                                 ' bytes converted to a string.
-                                If (FileEncodingByExt(testname) = enumEncodingTyp.fileUTF) Then
-                                    rawinhalercontents = My.Computer.FileSystem.ReadAllText(testname)
+                                If (FileEncodingByExt(tempfilename) = enumEncodingTyp.fileUTF) Then
+                                    rawinhalercontents = My.Computer.FileSystem.ReadAllText(tempfilename)
                                 Else
-                                    rawinhalercontents = BytesToString(My.Computer.FileSystem.ReadAllBytes(testname))
+                                    rawinhalercontents = BytesToString(My.Computer.FileSystem.ReadAllBytes(tempfilename))
                                 End If
                                 ' The saved copy is deleted right after reading, so the temp
                                 ' folder holds at most one attachment at a time.
-                                KillFile(testname, False)
+                                KillFile(tempfilename, False)
                             Catch
                                 inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_BAD)
-                                statusUpdater.UpdateActivityLog("ERROR: Sub ProcessMailItem Could not open file: " & testname)
+                                statusUpdater.UpdateActivityLog("ERROR: Sub ProcessMailItem Could not open file: " & tempfilename)
                                 ' Leaves without processing the body or any attachment collected
                                 ' so far. The caller still moves or flags the message using the
                                 ' Bad result.
@@ -377,18 +374,18 @@ continuedir:
 
                         Try
                             filename = cnullempty(outlookattachment.FileName)
-                            testname = SafePath(filename)
-                            testname = GetTempDir() & "\inhaler\" & testname
-                            outlookattachment.SaveAsFile(testname)
+                            tempfilename = SafePath(filename)
+                            tempfilename = GetTempDir() & "\inhaler\" & tempfilename
+                            outlookattachment.SaveAsFile(tempfilename)
                             myapp = currentmailitem.Application
                             With myapp
-                                emailmsg = .CreateItemFromTemplate(testname)
+                                emailmsg = .CreateItemFromTemplate(tempfilename)
                             End With
-                            KillFile(testname, False)
+                            KillFile(tempfilename, False)
                             ProcessMailItem(emailmsg, foldername, inhresult, False)
                         Catch
                             inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_BAD)
-                            statusUpdater.UpdateActivityLog("ERROR: Sub ProcessMailItem Could not open file: " & testname)
+                            statusUpdater.UpdateActivityLog("ERROR: Sub ProcessMailItem Could not open file: " & tempfilename)
                             Exit Sub
                         Finally
                             ReleaseObj(emailmsg)
@@ -575,11 +572,8 @@ continuedir:
     ''' imported twice. The comparison ignores case.
     ''' </summary>
     Public Function CheckForRestrictedFolder(ByVal outlookfolder As Outlook.Folder) As Boolean
-        Dim tempstr As String
         Try
-            tempstr = LCase(outlookfolder.Name)
-
-            Select Case tempstr
+            Select Case LCase(outlookfolder.Name)
                 Case "bad", "dupl", "imported"
                     Return True
             End Select
