@@ -175,8 +175,7 @@ skip:
 
             Dim surl As String = configurl & "/pcrbin/inhale2.exe"
             Dim XML2Send As String = "<ACTION>GETPCRMAILV3</ACTION><Sender><Id>" & configdatabaseid & "</Id><Credential type=""clear"">" & configpassword & "</Credential><Username>" & configlogin & "</Username><webtoken>" & configwebtoken & "</webtoken><FolderName>" & Join(folderlist, "||") & "</FolderName></Sender>"
-            Dim xmlreply As String = PostXMLData(XML2Send, surl, 60)
-            Return xmlreply
+            Return PostXMLData(XML2Send, surl, 60)
 
 
         Catch
@@ -261,7 +260,7 @@ skip:
             Try
                 FileName = ParseXML("name", mailbody, Nothing, "")
                 If FileName.FileEncodingByExt() = enumEncodingTyp.fileUTF Then
-                    FileContents = Ns_Common.Mod_Encodings.UTF8ToUTF16(DecodeBase64Bytes(ParseXML("content", mailbody, Nothing, "")), 65001)
+                    FileContents = Ns_Common.Mod_Encodings.UTF8ToUTF16(DecodeBase64Bytes(ParseXML("content", mailbody, Nothing, "")), Ns_Common.CP_UTF8)
                 Else
                     FileContents = DecodeBase64(ParseXML("content", mailbody, Nothing, ""))
                 End If

@@ -98,7 +98,7 @@ Friend Class clsInhalerProcessor
     Public Sub Document_Handler(ByVal attachmentlist As clsInhalerAttachments.AttachmentCollection, ByVal att As clsInhalerAttachments.Attachment, ByRef inhresult As modInhalerRun.clsInhaleResult)
         Dim codeblob As New codebloc
         Dim convert As New clsPCRTXT32(inhalerapppath, inhaleruserpath)
-        Dim arecNum As String = CStr(-1)
+        Dim arecNum As String = "-1"
         Dim returnxml As clsPCRrecord
         Dim rettvalstr As String
         Dim attachmentxml As String = ""
@@ -130,9 +130,7 @@ Friend Class clsInhalerProcessor
 
 
             'Check for downloaded files that are not resumes
-            Dim validresume As Boolean
-            validresume = Check4ValidResume(att.filetext, att.filename)
-            If Not validresume Then
+            If Not Check4ValidResume(att.filetext, att.filename) Then
                 inhresult.UpdateCurrentStatus(modInhalerRun.INHALE_RESULTS.Inhaled_BAD)
                 Exit Sub
             End If
@@ -270,13 +268,13 @@ Friend Class clsInhalerProcessor
             codeblob.Send("<Resume>", vbCrLf)
             codeblob.Send("<TextOrNonXMLResume>", vbCrLf)
             ' The payload is one CDATA section, so a "]]>" in the text is split across two sections.
-            codeblob.Send("<TextResume>" & Replace(UTF16ToUTF8(att.filetext, 65001), "]]>", "]]]]><![CDATA[>") & "</TextResume>", vbCrLf)
+            codeblob.Send("<TextResume>" & Replace(UTF16ToUTF8(att.filetext, CP_UTF8), "]]>", "]]]]><![CDATA[>") & "</TextResume>", vbCrLf)
             codeblob.Send("<Covername>" & Replace(CoverLetterName, "]]>", "]]]]><![CDATA[>") & "</Covername>", vbCrLf)
             codeblob.Send("<Coverletter>" & Replace(CoverLetterContents, "]]>", "]]]]><![CDATA[>") & "</Coverletter>", vbCrLf)
             codeblob.Send("<RealFileName>" & Replace(att.filename, "]]>", "]]]]><![CDATA[>") & "</RealFileName>", vbCrLf)
 
             If (FileEncodingByExt(att.filename) = enumEncodingTyp.fileUTF) Then
-                codeblob.Send("<ResumeRaw>" & EncodeBase64(CompressString(UTF16ToUTF8_B(att.filecontents, 65001), False, 15)) & "</ResumeRaw>", vbCrLf)
+                codeblob.Send("<ResumeRaw>" & EncodeBase64(CompressString(UTF16ToUTF8_B(att.filecontents, CP_UTF8), False, 15)) & "</ResumeRaw>", vbCrLf)
             Else
                 codeblob.Send("<ResumeRaw>" & EncodeBase64(CompressString(StringToBytes(att.filecontents), False, 15)) & "</ResumeRaw>", vbCrLf)
             End If
@@ -284,7 +282,7 @@ Friend Class clsInhalerProcessor
             codeblob.Send("</Resume>", vbCrLf)
 
             If rulesblstoremailbody Then
-                codeblob.Send("<Body>" & Replace(UTF16ToUTF8(att.mailbody, 65001), "]]>", "]]]]><![CDATA[>") & "</Body>", vbCrLf)
+                codeblob.Send("<Body>" & Replace(UTF16ToUTF8(att.mailbody, CP_UTF8), "]]>", "]]]]><![CDATA[>") & "</Body>", vbCrLf)
             Else
                 codeblob.Send("<Body></Body>", vbCrLf)
             End If
