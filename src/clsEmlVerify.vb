@@ -82,59 +82,59 @@ Class clsEmlVerify
     End Property
 
     Private Function DNSLookUp(Domain As String, dnstype As eDNSTYPE) As ArrayList
-        Dim recPtrType As Integer
-        Dim recTypePtr As IntPtr = IntPtr.Zero
-        Dim thisIP As IntPtr = IntPtr.Zero
+        Dim queryStatus As Integer
+        Dim resultsPtr As IntPtr = IntPtr.Zero
+        Dim recordPtr As IntPtr = IntPtr.Zero
         Dim thisDNS As DNS
         Dim pmxrecs As ArrayList
-        Dim alco As New ArrayList
+        Dim records As New ArrayList
 
         Try
-            recPtrType = DnsQuery(Domain, CShort(dnstype), 0, 0, recTypePtr, 0) 'Does the initial query for the given record type.
-            If recPtrType = 0 Then  'no error
-                thisIP = recTypePtr
+            queryStatus = DnsQuery(Domain, CShort(dnstype), 0, 0, resultsPtr, 0) 'Does the initial query for the given record type.
+            If queryStatus = 0 Then  'no error
+                recordPtr = resultsPtr
                 Do
-                    thisDNS = CType(Marshal.PtrToStructure(thisIP, GetType(DNS)), DNS)
-                    If thisIP.Equals(IntPtr.Zero) Then Exit Do
+                    thisDNS = CType(Marshal.PtrToStructure(recordPtr, GetType(DNS)), DNS)
+                    If recordPtr.Equals(IntPtr.Zero) Then Exit Do
 
                     If thisDNS.wType = dnstype Then
                         Select Case dnstype
                             Case eDNSTYPE.DNS_SOA
-                                alco.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
+                                records.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
                             Case eDNSTYPE.DNS_MX
                                 pmxrecs = DNSLookUp(Marshal.PtrToStringAuto(thisDNS.pAddress), eDNSTYPE.DNS_A)
                                 If pmxrecs.Count > 0 Then
-                                    alco.Add(Right("00" & thisDNS.pOther0.ToInt32, 3) & "||" & pmxrecs(0).ToString)
+                                    records.Add(Right("00" & thisDNS.pOther0.ToInt32, 3) & "||" & pmxrecs(0).ToString)
                                 End If
                             Case eDNSTYPE.DNS_A
-                                alco.Add(MakeIP(CInt(thisDNS.pAddress.ToInt64)))
+                                records.Add(MakeIP(CInt(thisDNS.pAddress.ToInt64)))
                             Case eDNSTYPE.DNS_CNAME
-                                alco.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
+                                records.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
                             Case eDNSTYPE.DNS_NS
-                                alco.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
+                                records.Add(Marshal.PtrToStringAuto(thisDNS.pAddress))
                             Case eDNSTYPE.DNS_TXT
                             Case eDNSTYPE.DNS_SRV
                         End Select
                     End If
-                    thisIP = thisDNS.pNext
+                    recordPtr = thisDNS.pNext
                     Sleep(50)
                 Loop
-                alco.Sort()
+                records.Sort()
             Else
-                Select Case recPtrType
+                Select Case queryStatus
                     ' Only these DnsQuery failures produce the single "BAD_MX" entry that
                     ' Check_Email maps to BAD_MX. Any other failure returns an empty list.
                     Case 9001, 9003, 9501, 9556, 9559, 9560, 9561, 9566, 9567, 9601, 9701, 9706, 9707, 9714, 9722
-                        alco.Add("BAD_MX")
+                        records.Add("BAD_MX")
                 End Select
             End If
         Finally
             ' This runs even when the walk throws. Each recursive lookup frees its own list; free type
             ' 1 frees every record of the list.
-            DnsRecordListFree(recTypePtr, 1)
+            DnsRecordListFree(resultsPtr, 1)
         End Try
 
-        Return alco
+        Return records
     End Function
 
     Private Function MakeIP(dwIP As Integer) As String
@@ -158,19 +158,19 @@ Class clsEmlVerify
     Public Function Check_Email(email_address As String, Optional from_email_address As String = "unknown@unknown.com", Optional domain As String = "127.0.0.1", Optional testconnection As Boolean = False) As eEMAIL_ADDRESS_VERIFY
         Dim Winsock As Object = CreateObject("MSWinsock.Winsock")
         Dim item_split() As String, indx As Integer, mx_records As ArrayList
-        Dim sState As eEMAIL_ADDRESS_VERIFY, strResponse As String, to_record As Date
-        Dim regexpval As String, arrvales() As String, regexpret As Integer, rexp As RegExp
+        Dim sState As eEMAIL_ADDRESS_VERIFY, strResponse As String, deadline As Date
+        Dim triedhosts As String, arrvales() As String, regexpret As Integer, rexp As RegExp
 
         Check_Email = eEMAIL_ADDRESS_VERIFY.UNKNOWN_OR_ERROR
         strResponse = ""
 
         rexp = New RegExp
-        regexpval = "|"
+        triedhosts = "|"
 
         Try
             ' RegMatch returns -1 when there is no match. An exception while matching is
             ' swallowed, and the check goes on.
-            regexpret = rexp.RegMatch(0, email_address, "^[A-Za-z0-9\._\%\+\-]+@[A-Za-z0-9\.\-_]+\.[A-Za-z]{2,4}$", arrvales)
+            regexpret = rexp.RegMatch(0, email_address, regexemailverify, arrvales)
             If regexpret = -1 Then
                 Check_Email = eEMAIL_ADDRESS_VERIFY.MALFORMED
                 Exit Function
@@ -217,21 +217,21 @@ Class clsEmlVerify
         For indx = 0 To mx_records.Count - 1
             item_split = Split(mx_records(indx).ToString, "||")
             Try
-                ' regexpval is a "|"-delimited list of addresses already tried, so two MX names
+                ' triedhosts is a "|"-delimited list of addresses already tried, so two MX names
                 ' that resolve to the same IP are connected to only once.
-                If InStr(1, regexpval, "|" & item_split(1) & "|", vbTextCompare) = 0 Then
+                If InStr(1, triedhosts, "|" & item_split(1) & "|", vbTextCompare) = 0 Then
                     Winsock.closeConnection()
                     ' One 60-second deadline covers the connect and every SMTP step on this host.
                     ' It is reset for each MX host.
-                    to_record = Now.AddSeconds(60)
+                    deadline = Now.AddSeconds(60)
                     Winsock.Timeout = 1
                     Winsock.Connect(item_split(1), 25)
-                    regexpval = regexpval & item_split(1) & "|"
+                    triedhosts = triedhosts & item_split(1) & "|"
                     Do While Winsock.state <> 7
                         If Winsock.state = 9 Then
                             Err.Raise(1, , "Timeout Connecting to Server")
                         End If
-                        If Now > to_record Then
+                        If Now > deadline Then
                             Err.Raise(1, , "Timeout Connecting to Server")
                         End If
                         Sleep(50)
@@ -245,7 +245,7 @@ Class clsEmlVerify
                                 strResponse &= Winsock.getData()
                             End If
                             If Winsock.state <> 7 Then Exit Do
-                            If Now > to_record Then Exit Do
+                            If Now > deadline Then Exit Do
                         Loop
                         If Len(strResponse) = 0 Then
                             Check_Email = eEMAIL_ADDRESS_VERIFY.BADCONNECTION
@@ -263,7 +263,7 @@ Class clsEmlVerify
 
                         'give socket timeout in case is server hangs
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
-                        If Now > to_record Then Err.Raise(1, , "Server Timed Out1.")
+                        If Now > deadline Then Err.Raise(1, , "Server Timed Out1.")
                         Sleep(50)
                     Loop
                     ' The code is looked for only in the first five characters of the reply.
@@ -283,7 +283,7 @@ Class clsEmlVerify
                             strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
-                        If Now > to_record Then Err.Raise(1, , "Server Timed Out2.")
+                        If Now > deadline Then Err.Raise(1, , "Server Timed Out2.")
                         Sleep(50)
                     Loop
                     If InStr(1, Left(strResponse, 5), "250") = 0 Then
@@ -298,7 +298,7 @@ Class clsEmlVerify
                             strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
-                        If Now > to_record Then Err.Raise(1, , "Server Timed Out3.")
+                        If Now > deadline Then Err.Raise(1, , "Server Timed Out3.")
                         Sleep(50)
                     Loop
                     If InStr(1, Left(strResponse, 5), "250") = 0 Then
@@ -315,7 +315,7 @@ Class clsEmlVerify
                             strResponse &= Winsock.getData()
                         End If
                         If (Winsock.state <> 7) Then Err.Raise(1, , "Server Disconnected.")
-                        If Now > to_record Then Err.Raise(1, , "Server Timed Out4.")
+                        If Now > deadline Then Err.Raise(1, , "Server Timed Out4.")
                         Sleep(50)
                     Loop
 
