@@ -38,8 +38,7 @@ Friend Class frmASP
                 If Len(sDatabaseId) > 0 Then sDbTmp = "&database=" & URLEncode(LCase(sDatabaseId))
                 Dim url As New Uri(sURL)
                 If InStr(1, sURL, "uid=") > 0 Then
-                    Dim Query As String = url.Query
-                    sTmp = "https://" & url.Host & "/pcrbin/list.exe" & Query & "&action=inhaler" & "&username=" & URLEncode(sUsername) & sDbTmp
+                    sTmp = "https://" & url.Host & "/pcrbin/list.exe" & url.Query & "&action=inhaler" & "&username=" & URLEncode(sUsername) & sDbTmp
                 Else
                     sTmp = "https://" & url.Host & "/pcrbin/list.exe?uid=odbc.txt&action=inhaler" & "&username=" & URLEncode(sUsername) & sDbTmp
                 End If
@@ -72,9 +71,9 @@ Friend Class frmASP
     Private Sub Web1_WebMessageReceived(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2WebMessageReceivedEventArgs) Handles Web1.WebMessageReceived
         '        e.WebMessageAsJson contains all the Oauth variables in a JSON
         Dim jss As New System.Web.Script.Serialization.JavaScriptSerializer()
-        Dim dict = jss.Deserialize(e.WebMessageAsJson, Response.GetType)
-        dict.host = txtURL.Text
-        Response = dict
+        Dim reply = jss.Deserialize(e.WebMessageAsJson, Response.GetType)
+        reply.host = txtURL.Text
+        Response = reply
         ' Close, not Hide: under Mono a hidden modal window leaves its owner disabled.
         Me.Close()
     End Sub
@@ -86,7 +85,7 @@ Friend Class frmASP
             oStart.WindowStyle = ProcessWindowStyle.Maximized
             oStart.FileName = "msedge"
             oStart.Arguments = "--new-window " & e.Uri
-            Dim oProc As Process = Process.Start(oStart)
+            Process.Start(oStart)
 
             Timer1.Enabled = True
             e.Handled = True

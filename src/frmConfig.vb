@@ -13,18 +13,18 @@ Class frmconfig
     ''' "/pcr.asp?uid=" and the database id added; one that already has it is used as is.
     ''' </summary>
     Private Sub cmdASP_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdASP.Click
-        Dim TQL_Frm As New Inhaler3.frmASP
+        Dim myfrmASP As New Inhaler3.frmASP
         If InStr(1, configurl, "uid=", vbTextCompare) = 0 Then
-            TQL_Frm.sURL = configurl & "/pcr.asp?uid=" & configdatabaseid
+            myfrmASP.sURL = configurl & "/pcr.asp?uid=" & configdatabaseid
         Else
-            TQL_Frm.sURL = configurl
+            myfrmASP.sURL = configurl
         End If
-        TQL_Frm.sUsername = configlogin
-        TQL_Frm.sDatabaseId = configdatabaseid
-        TQL_Frm.ShowDialog()
+        myfrmASP.sUsername = configlogin
+        myfrmASP.sDatabaseId = configdatabaseid
+        myfrmASP.ShowDialog()
 
 
-        With TQL_Frm.Response
+        With myfrmASP.Response
             ' Only a non-empty WebToken counts as a sign-in. Otherwise every config value stays as
             ' it was.
             If Len(.WebToken) > 0 Then
@@ -46,7 +46,7 @@ Class frmconfig
               End If
         End With
 
-        TQL_Frm.Close()
+        myfrmASP.Close()
 
     End Sub
 
@@ -102,14 +102,8 @@ Class frmconfig
         Try
             Dim result As String = ""
             Dim strdata As String
-            Dim database, login, password, webtoken As String
 
-            database = configdatabaseid
-            login = configlogin
-            password = configpassword
-            webtoken = configwebtoken
-
-            strdata = "<ACTION>TEST</ACTION>" & vbCrLf & "<Sender>" & vbCrLf & "<Id>" & database & "</Id>" & vbCrLf & "<Credential type=""clear"">" & password & "</Credential>" & vbCrLf & "<Username>" & login & "</Username>" & vbCrLf & "<Webtoken>" & webtoken & "</Webtoken></Sender>" & vbCrLf
+            strdata = "<ACTION>TEST</ACTION>" & vbCrLf & "<Sender>" & vbCrLf & "<Id>" & configdatabaseid & "</Id>" & vbCrLf & "<Credential type=""clear"">" & configpassword & "</Credential>" & vbCrLf & "<Username>" & configlogin & "</Username>" & vbCrLf & "<Webtoken>" & configwebtoken & "</Webtoken></Sender>" & vbCrLf
 
             result = PostXMLData(strdata, configurl & "/pcrbin/inhale2.exe", 60)
 
