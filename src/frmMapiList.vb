@@ -17,7 +17,7 @@ Friend Class frmMapiList
 
     End Sub
 
-    Private Sub Recurse_Dropdown(ByVal XMLnodes As Outlook.Folders, ByVal treefolder As TreeNode)
+    Private Sub Recurse_Dropdown(ByVal outlookfolders As Outlook.Folders, ByVal treefolder As TreeNode)
 
         Dim tagtext As String
         Dim tagvalue As String
@@ -27,12 +27,12 @@ Friend Class frmMapiList
         Try
 
             ' Outlook Folders collections are 1-based.
-            For nodecount = 1 To XMLnodes.Count
+            For nodecount = 1 To outlookfolders.Count
 
-                tagtext = Trim(XMLnodes.Item(nodecount).Name)
-                tagvalue = Trim(XMLnodes.Item(nodecount).Name)
+                tagtext = Trim(outlookfolders.Item(nodecount).Name)
+                tagvalue = Trim(outlookfolders.Item(nodecount).Name)
 
-                If XMLnodes.Item(nodecount).DefaultItemType = Outlook.OlItemType.olMailItem Then
+                If outlookfolders.Item(nodecount).DefaultItemType = Outlook.OlItemType.olMailItem Then
 
                     ' A folder with a blank name gets no node, and its subfolders are not listed.
                     mychildnode = Nothing
@@ -45,8 +45,8 @@ Friend Class frmMapiList
                             mychildnode = treefolder.Nodes.Add(tagtext, tagvalue)
                         End If
                     End If
-                    If XMLnodes.Item(nodecount).Folders.Count > 0 And mychildnode IsNot Nothing Then
-                        Recurse_Dropdown(XMLnodes.Item(nodecount).Folders, mychildnode)
+                    If outlookfolders.Item(nodecount).Folders.Count > 0 And mychildnode IsNot Nothing Then
+                        Recurse_Dropdown(outlookfolders.Item(nodecount).Folders, mychildnode)
                     End If
                     ' Checked at every level, so a cancel stops the nested calls as well as this
                     ' loop.

@@ -332,14 +332,14 @@ Friend Class frmRules1
 
 
         On Error Resume Next
-        Dim eventmap As New frmUserMap
-        eventmap.opener = Me
+        Dim usermap As New frmUserMap
+        usermap.opener = Me
 
         ' The item count is one past the last mapping's index, which is the slot a new mapping
         ' takes in emailFilters.
-        eventmap.FilterIndex = Val(lstFolderNames.Items.Count)
-        eventmap.EditMode = "ADD"
-        eventmap.ShowDialog()
+        usermap.FilterIndex = Val(lstFolderNames.Items.Count)
+        usermap.EditMode = "ADD"
+        usermap.ShowDialog()
 
 
     End Sub
@@ -408,12 +408,12 @@ Friend Class frmRules1
 
 
         On Error Resume Next
-        Dim eventmap As New frmUserMap
-        eventmap.opener = Me
+        Dim usermap As New frmUserMap
+        usermap.opener = Me
 
-        eventmap.FilterIndex = lstFolderNames.SelectedIndex
-        eventmap.EditMode = "EDIT"
-        eventmap.ShowDialog()
+        usermap.FilterIndex = lstFolderNames.SelectedIndex
+        usermap.EditMode = "EDIT"
+        usermap.ShowDialog()
 
 
     End Sub

@@ -72,13 +72,13 @@ Friend Class frmUserMap
         Dim sResponse As String = ""
         Dim sPassword As String = ""
         If Trim(txtURL) <> "" Then
-            Dim sHostName As String
+            Dim sTestURL As String
             If Trim(txtURL) <> "" Then
-                sHostName = Trim(txtURL)
+                sTestURL = Trim(txtURL)
             Else
-                sHostName = Trim("")
+                sTestURL = Trim("")
             End If
-            sHostName = sHostName & "/pcrbin/inhale2.exe"
+            sTestURL = sTestURL & "/pcrbin/inhale2.exe"
 
 
             Dim asCommand As String = "<TESTPCRURL><ACTION>TEST</ACTION>" & vbNewLine &
@@ -89,7 +89,7 @@ Friend Class frmUserMap
                                       "</Sender></TESTPCRURL>"
 
 
-            sResponse = PostXMLData(asCommand, sHostName, 60)
+            sResponse = PostXMLData(asCommand, sTestURL, 60)
             If Strings.Left(sResponse, 8) <> "DATABASE" Then
                 sResponse = "It appears that the inhale2.exe cgi does not exist on your server. Please contact SelleLor for assistance."
             End If
@@ -101,19 +101,19 @@ Friend Class frmUserMap
     Private Sub Command1_Click(sender As Object, e As EventArgs) Handles Command1.Click
 
 
-        Dim shorty As String = "<MAILTYPE>" & cmbMailType.Text & "</MAILTYPE><FOLDER>" & txtMailFolder.Text & "</FOLDER><MRECURSE>" & IIf(ckMailRecurse.Checked, "Y", "") & "</MRECURSE><DIR>" & txtFolder.Text & "</DIR>" &
+        Dim mappingspec As String = "<MAILTYPE>" & cmbMailType.Text & "</MAILTYPE><FOLDER>" & txtMailFolder.Text & "</FOLDER><MRECURSE>" & IIf(ckMailRecurse.Checked, "Y", "") & "</MRECURSE><DIR>" & txtFolder.Text & "</DIR>" &
             "<RECURSE>" & IIf(ckFileRecurse.Checked, "Y", "") & "</RECURSE><URL>" & txtURL & "</URL><ASSIGN>" & txtUserID.Text & "</ASSIGN><DATABASE>" & txtdatabaseid & "</DATABASE><USERNAME>" & txtUserName & "</USERNAME>" &
             "<PASSWORD>" & EncodeBase64(StrEncode(txtPassword, 272808307, True)) & "</PASSWORD><WEBTOKEN>" & EncodeBase64(StrEncode(txtWebToken, 272808307, True)) & "</WEBTOKEN><INTLFILE>" & IIf(ckIntlFile.Checked, 1, 0) & "</INTLFILE><INTLMAIL>" & IIf(ckIntlMail.Checked, 1, 0) & "</INTLMAIL><ENABLED>" & IIf(ckEnabled.Checked, "", "N") & "</ENABLED><ROLLUP>" & tbRollup.Text & "</ROLLUP>"
 
         If EditMode = "EDIT" Then
-            emailFilters(FilterIndex) = shorty
+            emailFilters(FilterIndex) = mappingspec
             opener.lstFolderNames.Items(FilterIndex) = "User Name: " & txtUserID.Text & " Folder: " & Trim(txtMailFolder.Text & " " & txtFolder.Text)
         End If
 
         If EditMode = "ADD" Then
             opener.lstFolderNames.Items.Add("User Name: " & txtUserID.Text & " Folder: " & Trim(txtMailFolder.Text & " " & txtFolder.Text))
             ReDim Preserve emailFilters(opener.lstFolderNames.Items.Count)
-            emailFilters(FilterIndex) = shorty
+            emailFilters(FilterIndex) = mappingspec
         End If
         Close()
     End Sub
