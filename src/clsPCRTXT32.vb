@@ -1695,7 +1695,7 @@ skip_save_tag:
         '   resumedoc   - converted document data
         '   resumetext  - text extraction from resumedoc
 
-        Dim utf As Boolean
+        Dim notImplemented As Boolean
         Dim b As clsPCRTXT32
         Dim work As codebloc
         Dim dot As Integer
@@ -1734,14 +1734,14 @@ skip_save_tag:
                 Select Case filetyp
                     Case "DOC"
                         Try
-                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.DOC_FORMAT, utf)
+                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.DOC_FORMAT, notImplemented)
                             work("resumetext") = b.RTFToText(work("resumedoc"))
                             work("rtype") = "W"
                         Catch
                         End Try
                     Case "DOCX"
                         Try
-                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.DOCX_FORMAT, utf)
+                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.DOCX_FORMAT, notImplemented)
                             work("resumetext") = b.RTFToText(work("resumedoc"))
                             work("rtype") = "W"
                         Catch
@@ -1755,7 +1755,7 @@ skip_save_tag:
                         End Try
                     Case "TXT"
                         Try
-                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.TXT_FORMAT, utf)
+                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.TXT_FORMAT, notImplemented)
                             ' Plain text is kept as the text itself; only the document is
                             ' converted to RTF.
                             work("resumetext") = work("sdata")
@@ -1766,7 +1766,7 @@ skip_save_tag:
                         Try
                             ' ConvertDoc takes two steps here, PDF to text and then text to RTF,
                             ' and the text is read back from that RTF.
-                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.PDF_FORMAT, utf)
+                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.PDF_FORMAT, notImplemented)
                             work("resumetext") = b.RTFToText(work("resumedoc"))
                             work("rtype") = "P"
                         Catch
@@ -1776,13 +1776,13 @@ skip_save_tag:
                             work("resumedoc") = work("sdata")
                             ' For HTML the original markup is kept as the document, and only the
                             ' text is converted.
-                            work("resumetext") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.TXT_FORMAT, DOC_FORMAT_ENUM.HTML_FORMAT, utf)
+                            work("resumetext") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.TXT_FORMAT, DOC_FORMAT_ENUM.HTML_FORMAT, notImplemented)
                             work("rtype") = "H"
                         Catch
                         End Try
                     Case Else
                         Try
-                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.TXT_FORMAT, utf)
+                            work("resumedoc") = b.ConvertDoc(work("sdata"), DOC_FORMAT_ENUM.RTF_FORMAT, DOC_FORMAT_ENUM.TXT_FORMAT, notImplemented)
                             work("resumetext") = work("sdata")
                             work("rtype") = "R"
                             If Len(work("resumetext")) = 0 Then work("uploaderror") = 6
