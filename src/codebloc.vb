@@ -154,66 +154,66 @@ Friend Class codebloc
     ''' caller's fragments.
     ''' </summary>
     Private Function QuickSort(ByVal MyData() As String, ByVal LowerBound As Integer, ByVal UpperBound As Integer, ByVal SortField As String) As Boolean
-        Dim Middle As Integer, Tale As Integer, Temp As String, Swap As String
+        Dim Middle As Integer, Tail As Integer, Temp As String, Swap As String
         Dim Start As Integer
         QuickSort = False
         If Not IsArray(MyData) Then Exit Function
         Start = LowerBound
-        Tale = UpperBound
+        Tail = UpperBound
         If UpperBound <= LowerBound Then Exit Function
         Middle = (LowerBound + UpperBound) \ 2
         ' The pivot is the sort field of the middle fragment, not the whole fragment.
         Temp = ParseXML(SortField, MyData(Middle), Nothing, "")
-        Do Until Start > Tale
+        Do Until Start > Tail
             ' StrComp with vbTextCompare ignores case and returns -1 when the left value sorts
             ' first. The bound check keeps the scan inside this range.
             Do While (StrComp(ParseXML(SortField, MyData(Start), Nothing, ""), Temp, vbTextCompare) = -1 And Start < UpperBound)
                 Start = Start + 1
             Loop
-            Do While (StrComp(Temp, ParseXML(SortField, MyData(Tale), Nothing, ""), vbTextCompare) = -1 And Tale > LowerBound)
-                Tale = Tale - 1
+            Do While (StrComp(Temp, ParseXML(SortField, MyData(Tail), Nothing, ""), vbTextCompare) = -1 And Tail > LowerBound)
+                Tail = Tail - 1
             Loop
-            If Start <= Tale Then
+            If Start <= Tail Then
                 Swap = MyData(Start)
-                MyData(Start) = MyData(Tale)
-                MyData(Tale) = Swap
+                MyData(Start) = MyData(Tail)
+                MyData(Tail) = Swap
                 Start = Start + 1
-                Tale = Tale - 1
+                Tail = Tail - 1
             End If
         Loop
         ' Each side is sorted only when it holds at least two elements.
-        If LowerBound < Tale Then QuickSort(MyData, LowerBound, Tale, SortField)
+        If LowerBound < Tail Then QuickSort(MyData, LowerBound, Tail, SortField)
         If Start < UpperBound Then QuickSort(MyData, Start, UpperBound, SortField)
         QuickSort = True
     End Function
     Private Function NumericQuickSort(ByVal MyData() As String, ByVal LowerBound As Integer, ByVal UpperBound As Integer, ByVal SortField As String) As Boolean
-        Dim Middle As Integer, Tale As Integer, Temp As String, Swap As String
+        Dim Middle As Integer, Tail As Integer, Temp As String, Swap As String
         Dim Start As Integer
         NumericQuickSort = False
         If Not IsArray(MyData) Then Exit Function
         Start = LowerBound
-        Tale = UpperBound
+        Tail = UpperBound
         If UpperBound <= LowerBound Then Exit Function
         Middle = (LowerBound + UpperBound) \ 2
         Temp = ParseXML(SortField, MyData(Middle), Nothing, "")
-        Do Until Start > Tale
+        Do Until Start > Tail
             ' Val reads only the leading number and gives 0 for text, so "10" sorts after "9"
             ' here, while the text sort puts "10" first. "12abc" counts as 12.
             Do While (Val(ParseXML(SortField, MyData(Start), Nothing, "")) < Val(Temp) And Start < UpperBound)
                 Start = Start + 1
             Loop
-            Do While (Val(Temp) < Val(ParseXML(SortField, MyData(Tale), Nothing, "")) And Tale > LowerBound)
-                Tale = Tale - 1
+            Do While (Val(Temp) < Val(ParseXML(SortField, MyData(Tail), Nothing, "")) And Tail > LowerBound)
+                Tail = Tail - 1
             Loop
-            If Start <= Tale Then
+            If Start <= Tail Then
                 Swap = MyData(Start)
-                MyData(Start) = MyData(Tale)
-                MyData(Tale) = Swap
+                MyData(Start) = MyData(Tail)
+                MyData(Tail) = Swap
                 Start = Start + 1
-                Tale = Tale - 1
+                Tail = Tail - 1
             End If
         Loop
-        If LowerBound < Tale Then NumericQuickSort(MyData, LowerBound, Tale, SortField)
+        If LowerBound < Tail Then NumericQuickSort(MyData, LowerBound, Tail, SortField)
         If Start < UpperBound Then NumericQuickSort(MyData, Start, UpperBound, SortField)
         NumericQuickSort = True
     End Function
