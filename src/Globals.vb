@@ -1042,7 +1042,7 @@ EndFunction:
     ''' </summary>
     Public Function Get_Timer_Ticks() As Double
         On Error Resume Next
-        Get_Timer_Ticks = DateDiff(DateInterval.Second, CDate(#1/1/1899#), Now)
+        Get_Timer_Ticks = DateDiff(DateInterval.Second, #1/1/1899#, Now)
     End Function
 
     Public Function HTMLencode(ByRef words As String, Optional ByRef addbreakchars As Boolean = False) As String

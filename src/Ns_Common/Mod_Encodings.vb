@@ -144,26 +144,26 @@ Module Mod_Encodings
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
     Public Function StrEncode(ByVal s() As Byte, ByVal key As Integer, salt As Boolean) As Byte()
-        Dim i As Integer, musk1 As Integer, musk2 As Integer, musk3 As Integer, musk4 As Integer, sLength As Integer
+        Dim i As Integer, mask1 As Integer, mask2 As Integer, mask3 As Integer, mask4 As Integer, sLength As Integer
         Dim localbytes(s.Length - 1) As Byte
 
         sLength = s.Length
         Array.Copy(s, localbytes, s.Length)
-        musk1 = 11 + (key Mod 233)
-        musk2 = 7 + (key Mod 239)
-        musk3 = 5 + (key Mod 241)
-        musk4 = 3 + (key Mod 251)
+        mask1 = 11 + (key Mod 233)
+        mask2 = 7 + (key Mod 239)
+        mask3 = 5 + (key Mod 241)
+        mask4 = 3 + (key Mod 251)
         For i = 1 To sLength - 1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 1) Xor (musk1 * localbytes(i - 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 1) Xor (mask1 * localbytes(i - 1) Mod 256)))
         Next
         For i = sLength - 2 To 0 Step -1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 1) Xor (musk2 * localbytes(i + 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 1) Xor (mask2 * localbytes(i + 1) Mod 256)))
         Next
         For i = 2 To sLength - 1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 2) Xor (musk3 * localbytes(i - 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 2) Xor (mask3 * localbytes(i - 1) Mod 256)))
         Next
         For i = sLength - 3 To 0 Step -1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 2) Xor (musk4 * localbytes(i + 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 2) Xor (mask4 * localbytes(i + 1) Mod 256)))
         Next
         Return localbytes
 
@@ -176,26 +176,26 @@ Module Mod_Encodings
     End Function
 
     Public Function StrDecode(ByVal s() As Byte, ByVal key As Integer, salt As Boolean) As Byte()
-        Dim i As Integer, musk1 As Integer, musk2 As Integer, musk3 As Integer, musk4 As Integer, sLength As Integer
+        Dim i As Integer, mask1 As Integer, mask2 As Integer, mask3 As Integer, mask4 As Integer, sLength As Integer
         Dim localbytes(s.Length - 1) As Byte
         sLength = s.Length
-        musk1 = 11 + (key Mod 233)
-        musk2 = 7 + (key Mod 239)
-        musk3 = 5 + (key Mod 241)
-        musk4 = 3 + (key Mod 251)
+        mask1 = 11 + (key Mod 233)
+        mask2 = 7 + (key Mod 239)
+        mask3 = 5 + (key Mod 241)
+        mask4 = 3 + (key Mod 251)
         Array.Copy(s, localbytes, sLength)
 
         For i = 0 To sLength - 3
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 2) Xor (musk4 * localbytes(i + 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 2) Xor (mask4 * localbytes(i + 1) Mod 256)))
         Next
         For i = sLength - 1 To 2 Step -1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 2) Xor (musk3 * localbytes(i - 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 2) Xor (mask3 * localbytes(i - 1) Mod 256)))
         Next
         For i = 0 To sLength - 2
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 1) Xor (musk2 * localbytes(i + 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i + 1) Xor (mask2 * localbytes(i + 1) Mod 256)))
         Next
         For i = sLength - 1 To 1 Step -1
-            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 1) Xor (musk1 * localbytes(i - 1) Mod 256)))
+            localbytes(i) = CByte(localbytes(i) Xor (localbytes(i - 1) Xor (mask1 * localbytes(i - 1) Mod 256)))
         Next
         Return localbytes
 

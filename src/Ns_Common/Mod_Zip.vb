@@ -6,8 +6,7 @@ Namespace Ns_Common
 Public Module Mod_Zip
 
     Public Function DecompressString(TheString As String, Optional ByVal gzip As Boolean = False) As String
-        Dim localstring As String = BytesToString(DecompressBytes(StringToBytes(TheString), gzip), 1252)
-        Return localstring
+        Return BytesToString(DecompressBytes(StringToBytes(TheString), gzip), 1252)
     End Function
 
     Public Function DecompressBytes(TheBytes() As Byte, Optional ByVal gzip As Boolean = False) As Byte()
